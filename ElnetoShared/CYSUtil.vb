@@ -100,7 +100,7 @@ Public Class CYSUtil
 
     ''' <summary>Gives the window and its controls the programs' common font.</summary>
     Public Shared Sub YSUtil_SetTheme(ByVal theControl As Control)
-        theControl.Font = SystemFonts.MessageBoxFont
+        theControl.Font = SystemFonts.DefaultFont
     End Sub
 
     ''' <summary>A folder dialog; returns the chosen folder, or "" when cancelled.</summary>

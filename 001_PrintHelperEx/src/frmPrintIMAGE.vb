@@ -216,7 +216,7 @@ ErrorHandler:
         ErrCode = 16
         Dim pageTypes As Integer = CInt(GetSetting(m_appTitle, m_section, "ImagePageTypes", CStr(UserPrintChoice.All)))
         pageStart = CInt(GetSetting(m_appTitle, m_section, "ImagePageFrom", CStr(0)))
-        pageEnd = CInt(GetSetting(m_appTitle, m_section, "ImagePageFrom", CStr(0)))
+        pageEnd = CInt(GetSetting(m_appTitle, m_section, "ImagePageTo", CStr(0)))
 
         ' Any value other than All and Odd is treated as Even here.
         If pageTypes <> UserPrintChoice.All Then

@@ -277,6 +277,7 @@ PROC_ERR:
             If iPDFPageFrom <> 0 And iPDFPageTo <> 0 Then
                 m_imagePrintDocument.PrinterSettings.FromPage = iPDFPageFrom
                 m_imagePrintDocument.PrinterSettings.ToPage = iPDFPageTo
+                m_imagePrintDocument.PrinterSettings.PrintRange = Printing.PrintRange.SomePages
                 WriteToLog("ProPrintPDF", "Limiting page range to " & CType(iPDFPageFrom, String) & " - " & CType(iPDFPageTo, String))
             Else
                 m_imagePrintDocument.PrinterSettings.PrintRange = Printing.PrintRange.AllPages
@@ -287,12 +288,12 @@ PROC_ERR:
 
         iLineNumb = 7
         If iPDFPageTypes = PrintSubRange.EvenPagesOnly Then
-            Dim iCurrentPage As Integer = 1
+            Dim iCurrentPage As Integer = 0
             Dim iLastPage As Integer = m_workspaceViewer.Images.Count - 1
             ' Each RemoveAt shifts the later images down by one, so advancing the index by one
-            ' skips the image that moved into the freed slot. Five images starting at index 1 lose
-            ' the second and fourth; the loop below, starting at index 0, removes the first, third
-            ' and fifth.
+            ' skips the image that moved into the freed slot. For even pages, five images starting
+            ' at index 0 lose the first, third and fifth; for odd pages, the loop below, starting
+            ' at index 1, removes the second and fourth.
             Do While iCurrentPage <= iLastPage
                 m_workspaceViewer.Images.RemoveAt(iCurrentPage)
                 WriteToLog("AtalasoftPrintPDF", "RemoveAt Image: " & iCurrentPage.ToString)
@@ -301,7 +302,7 @@ PROC_ERR:
             Loop
         End If
         If iPDFPageTypes = PrintSubRange.OddPagesOnly Then
-            Dim iCurrentPage As Integer = 0
+            Dim iCurrentPage As Integer = 1
             Dim iLastPage As Integer = m_workspaceViewer.Images.Count - 1
             Do While iCurrentPage <= iLastPage
                 m_workspaceViewer.Images.RemoveAt(iCurrentPage)
@@ -613,9 +614,9 @@ PROC_ERR:
         If iReduceToFit = PrintScaleType.DontScale Then
             theReturnScaleType = PDFPrinter.PrintScaleType.None
         ElseIf iReduceToFit = PrintScaleType.ReduceOnly Then
-            theReturnScaleType = PDFPrinter.PrintScaleType.Scale
-        ElseIf iReduceToFit = PrintScaleType.Scale Then
             theReturnScaleType = PDFPrinter.PrintScaleType.ReduceOnly
+        ElseIf iReduceToFit = PrintScaleType.Scale Then
+            theReturnScaleType = PDFPrinter.PrintScaleType.Scale
         End If
 
 ' Resume PROC_EXIT also runs this block after an error, so the function still logs and returns

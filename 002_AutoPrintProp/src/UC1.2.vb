@@ -222,7 +222,7 @@ Err:	'if user exits without selecting a folder
     End Sub
 
 
-    Private Sub cmdSaveFolder_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Private Sub cmdSaveFolder_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdSaveFolder.Click
         ' The foreground window is passed to the folder dialog as its owner.
         Dim hWnd As Integer = GetForegroundWindow()
         Dim rootFolder As String
@@ -305,13 +305,13 @@ Err:	'if user exits without selecting a folder
         SetDirty()
     End Sub
 
-    Private Sub chkRemoveEmailHeaderWanted_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub chkRemoveEmailHeaderWanted_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles chkRemoveEmailHeaderWanted.CheckedChanged
         SetDirty()
     End Sub
-    Private Sub chkPageNumbersWanted_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub chkPageNumbersWanted_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles chkPageNumbersWanted.CheckedChanged
         SetDirty()
     End Sub
-    Private Sub chkIncludeAccountNameWanted_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub chkIncludeAccountNameWanted_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs) Handles chkIncludeAccountNameWanted.CheckedChanged
         SetDirty()
     End Sub
     Private Sub chkIncludeAttachmentNames_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs)
@@ -327,7 +327,7 @@ Err:	'if user exits without selecting a folder
         SetDirty()
     End Sub
 
-    Private Sub txtSaveFolder_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+    Private Sub txtSaveFolder_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles txtSaveFolder.TextChanged
         SetDirty()
     End Sub
 
@@ -350,7 +350,7 @@ Err:	'if user exits without selecting a folder
 
     End Sub
 
-    Private Sub txtExceptionsList_TextChanged(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub txtExceptionsList_TextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles txtExceptionsList.TextChanged
         SetDirty()
     End Sub
     Private Sub chkPrintEmailOptions_CheckedChanged(ByVal sender As Object, ByVal e As EventArgs)

@@ -49,11 +49,11 @@ Partial Public Class UC1
     ''' <summary>
     ''' Any edit to either combo marks the settings as changed.
     ''' </summary>
-    Private Sub cboPageNumberPosition_TextChanged(sender As Object, e As EventArgs)
+    Private Sub cboPageNumberPosition_TextChanged(sender As Object, e As EventArgs) Handles cboPageNumberPosition.TextChanged
         SetDirty()
     End Sub
 
-    Private Sub cboPageNumbersAlignment_TextChanged(sender As Object, e As EventArgs)
+    Private Sub cboPageNumbersAlignment_TextChanged(sender As Object, e As EventArgs) Handles cboPageNumbersAlignment.TextChanged
         SetDirty()
     End Sub
 

@@ -375,7 +375,7 @@ EH:
         theOutlookApp = Nothing
     End Function
 
-    Private Sub cmdCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub cmdCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdCancel.Click
         m_cancelWanted = True
     End Sub
 

@@ -102,6 +102,8 @@ Public Class frmPrinterPageSetups
             'Serialize and save page settings
             Dim mySerializer As XmlSerializer
             mySerializer = New XmlSerializer(m_pageSettings.GetType)
+            ' Mono reads Duplex 0 (no Duplex member) for a CUPS queue, which XmlSerializer refuses.
+            If m_pageSettings.PrinterSettings.Duplex = 0 Then m_pageSettings.PrinterSettings.Duplex = Duplex.Default
             mySerializer.Serialize(m_Writer, m_pageSettings)
             m_Writer.Close()
 
@@ -169,6 +171,7 @@ Error_Renamed:
             Dim oSerializer As XmlSerializer
             m_printerSettings.PrintFileName = "abc.txt"
             oSerializer = New XmlSerializer(m_pageSettings.GetType)
+            If m_pageSettings.PrinterSettings.Duplex = 0 Then m_pageSettings.PrinterSettings.Duplex = Duplex.Default
             oSerializer.Serialize(oWriter, m_pageSettings)
             oWriter.Close()
         End If
@@ -254,6 +257,7 @@ Error_Renamed:
             'Serialize and save page settings
             Dim mySerializer As XmlSerializer
             mySerializer = New XmlSerializer(m_pageSettings.GetType)
+            If m_pageSettings.PrinterSettings.Duplex = 0 Then m_pageSettings.PrinterSettings.Duplex = Duplex.Default
             mySerializer.Serialize(m_Writer, m_pageSettings)
             m_Writer.Close()
 
@@ -338,6 +342,7 @@ Error_Renamed:
             Dim oSerializer As XmlSerializer
             m_printerSettings.PrintFileName = "abc.txt"
             oSerializer = New XmlSerializer(oSettings.GetType)
+            If oSettings.PrinterSettings.Duplex = 0 Then oSettings.PrinterSettings.Duplex = Duplex.Default
             oSerializer.Serialize(oSW, oSettings)
 
             oSW.Flush()
