@@ -81,7 +81,9 @@ Public Class frmPickOutlookFolders
         CancelButton = cmdCancel
 
         For Each store As Outlook.MAPIFolder In session.Folders
-            tvwFolders.Nodes.Add(MakeNode(store))
+            Dim storeNode As TreeNode = MakeNode(store)
+            tvwFolders.Nodes.Add(storeNode)
+            storeNode.Expand()
         Next
         MarkNodes(tvwFolders.Nodes, New HashSet(Of String)(markedKeys))
         cmdOK.Enabled = multiSelect OrElse tvwFolders.SelectedNode IsNot Nothing

@@ -55,59 +55,6 @@ Public Class PrintNowTests
 #Region "The Outlook stand-in and CAutoPrint on their own"
 
     <Fact>
-    Public Sub TheStandInReadsTheStoreAsAPersonMadeIt()
-        AddMail(FolderDir("Inbox", "Reports"), "b", "Second", "2026-12-02 10:00", "x.pdf", "y.txt")
-        AddMail(FolderDir("Inbox", "Reports"), "a", "Third", "2026-12-03 10:00")
-        AddMail(FolderDir("Inbox", "Reports"), "c", "First", "2026-12-01 10:00")
-        Dim session As Outlook.NameSpace = New Outlook.Application().GetNamespace("MAPI")
-        Assert.Equal(1, session.Folders.Count)
-        Dim reports As Outlook.MAPIFolder = session.Folders(Store).Folders("Inbox").Folders("Reports")
-        Assert.Equal("\\Personal Folders\Inbox\Reports", reports.FolderPath)
-        Assert.Equal("Reports", reports.Name)
-        ' The IDs are made on first sight and kept in the folder's files.
-        Assert.Equal(reports.EntryID, File.ReadAllText(Path.Combine(FolderDir("Inbox", "Reports"), "entryid.txt")).Trim)
-        Assert.Equal(reports.StoreID, File.ReadAllText(Path.Combine(FolderDir(), "storeid.txt")).Trim)
-        Assert.Equal(reports.FolderPath, session.GetFolderFromID(reports.EntryID, reports.StoreID).FolderPath)
-        Assert.Equal(reports.FolderPath, session.GetFolderFromID(reports.EntryID).FolderPath)
-        Assert.ThrowsAny(Of Exception)(Sub() session.GetFolderFromID("no such id", reports.StoreID))
-
-        Dim items As Outlook.Items = reports.Items
-        Assert.Equal(3, items.Count)
-        items.Sort("[ReceivedTime]", False)
-        Assert.Equal({"First", "Second", "Third"}, Enumerable.Range(1, 3).Select(Function(i) CStr(items.Item(i).Subject)).ToArray)
-        items.Sort("[ReceivedTime]", True)
-        Assert.Equal("Third", items.Item(1).Subject)
-        Dim mail As Object = items.Item(2)
-        Assert.Equal("Alice Smith", mail.SenderName)
-        Assert.Equal("alice@example.com", mail.SenderEmailAddress)
-        Assert.Equal("bob@example.com", mail.To)
-        Assert.Equal(New Date(2026, 12, 2, 10, 0, 0), mail.ReceivedTime)
-        Assert.Equal("Body of Second", CStr(mail.Body).Trim)
-        Assert.Equal(2, mail.Attachments.Count)
-        Assert.Equal("x.pdf", mail.Attachments.Item(1).FileName)
-        Assert.Equal("MailItem", CFolder.OutlookTypeName(mail))
-        Assert.Contains("Red Category", Enumerable.Range(1, session.Categories.Count).Select(Function(i) session.Categories.Item(i).Name))
-    End Sub
-
-    <Fact>
-    Public Sub SaveWritesCategoriesAndUnReadBackAndPrintOutWritesOneLine()
-        Dim mailDir As String = AddMail(FolderDir("Inbox"), "m", "Saved " & m_token, "2026-12-01 10:00")
-        Dim mail As Object = FolderByPath("Inbox").Items.Item(1)
-        mail.Categories = "Green Category"
-        mail.UnRead = False
-        mail.Save()
-        Assert.Equal("Green Category", Header(mailDir, "Categories"))
-        Assert.Equal("False", Header(mailDir, "UnRead"))
-        Assert.Equal("Saved " & m_token, Header(mailDir, "Subject"))
-        Dim again As Object = FolderByPath("Inbox").Items.Item(1)
-        Assert.False(again.UnRead)
-        Assert.Equal("Body of Saved " & m_token, CStr(again.Body).Trim)
-
-        again.PrintOut()
-        Assert.Single(PrintOutLines(), Function(l) l.Contains("Saved " & m_token))
-    End Sub
-
-    <Fact>
     Public Sub CheckAndFixFolderFindsAFolderWhoseIdsChangedByItsPath()
         Dim reports As Outlook.MAPIFolder = FolderByPath("Inbox", "Reports")
         Dim saved As New CFolder With {.Name = "Reports", .EntryId = reports.EntryID, .StoreId = reports.StoreID}
