@@ -331,19 +331,7 @@ Public Class ConvertOcrWordTests
             "<< /Type /Font /Subtype /Type1 /BaseFont /Helvetica >>",
             "<< /Type /Page /Parent 2 0 R /MediaBox [0 0 612 792] /Resources << /Font << /F1 3 0 R >> >> /Contents 5 0 R >>",
             "<< /Length " & content.Length & " >>" & vbLf & "stream" & vbLf & content.ToString() & vbLf & "endstream"}
-        Dim body As New StringBuilder("%PDF-1.4" & vbLf)
-        Dim offsets As New List(Of Integer)
-        For i As Integer = 0 To objects.Count - 1
-            offsets.Add(body.Length)
-            body.Append((i + 1) & " 0 obj" & vbLf & objects(i) & vbLf & "endobj" & vbLf)
-        Next
-        Dim xref As Integer = body.Length
-        body.Append("xref" & vbLf & "0 " & (objects.Count + 1) & vbLf & "0000000000 65535 f " & vbLf)
-        For Each offset As Integer In offsets
-            body.Append(offset.ToString("0000000000") & " 00000 n " & vbLf)
-        Next
-        body.Append("trailer" & vbLf & "<< /Size " & (objects.Count + 1) & " /Root 1 0 R >>" & vbLf & "startxref" & vbLf & xref & vbLf & "%%EOF" & vbLf)
-        File.WriteAllText(pdf, body.ToString(), Encoding.ASCII)
+        WritePdf(pdf, objects)
     End Sub
 
     ''' <summary>A white image with the text in large black letters.</summary>

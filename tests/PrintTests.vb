@@ -288,19 +288,7 @@ Public Class PrintTests
             "<< /Type /Page /Parent 2 0 R /MediaBox [0 0 612 792] /Annots [4 0 R] /Resources << /Font << /Helv 5 0 R >> >> >>",
             "<< /FT /Tx /T (CustomerName) /V (" & value & ") /DA (/Helv 48 Tf 0 g) /Type /Annot /Subtype /Widget /Rect [72 600 540 680] /P 3 0 R /F 4 >>",
             "<< /Type /Font /Subtype /Type1 /BaseFont /Helvetica >>"}
-        Dim body As New StringBuilder("%PDF-1.4" & vbLf)
-        Dim offsets As New List(Of Integer)
-        For i As Integer = 0 To objects.Count - 1
-            offsets.Add(body.Length)
-            body.Append((i + 1) & " 0 obj" & vbLf & objects(i) & vbLf & "endobj" & vbLf)
-        Next
-        Dim xref As Integer = body.Length
-        body.Append("xref" & vbLf & "0 " & (objects.Count + 1) & vbLf & "0000000000 65535 f " & vbLf)
-        For Each offset As Integer In offsets
-            body.Append(offset.ToString("0000000000") & " 00000 n " & vbLf)
-        Next
-        body.Append("trailer" & vbLf & "<< /Size " & (objects.Count + 1) & " /Root 1 0 R >>" & vbLf & "startxref" & vbLf & xref & vbLf & "%%EOF" & vbLf)
-        File.WriteAllText(pdf, body.ToString(), Encoding.ASCII)
+        WritePdf(pdf, objects)
     End Sub
 #End Region
 End Class

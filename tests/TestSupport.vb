@@ -125,6 +125,11 @@ Public Module TestSupport
                         "] /Resources << /Font << /F1 3 0 R >> >> /Contents " & (5 + i * 2) & " 0 R >>")
             objects.Add("<< /Length " & content.Length & " >>" & vbLf & "stream" & vbLf & content & vbLf & "endstream")
         Next
+        WritePdf(pdf, objects)
+    End Sub
+
+    ''' <summary>A PDF file of these objects (numbered from 1, the first the catalog) with its cross-reference table.</summary>
+    Public Sub WritePdf(ByVal pdf As String, ByVal objects As IList(Of String))
         Dim body As New StringBuilder("%PDF-1.4" & vbLf)
         Dim offsets As New List(Of Integer)
         For i As Integer = 0 To objects.Count - 1
