@@ -364,9 +364,11 @@ Public Class PrintNowTests
     End Function
 
     Private Shared Function FolderByPath(ByVal ParamArray parts() As String) As Outlook.MAPIFolder
-        Dim folder As Outlook.MAPIFolder = New Outlook.Application().GetNamespace("MAPI").Folders(Store)
-        For Each part As String In parts
-            folder = folder.Folders(part)
+        Dim folders As IEnumerable = New Outlook.Application().GetNamespace("MAPI").Folders
+        Dim folder As Outlook.MAPIFolder = Nothing
+        For Each part As String In {Store}.Concat(parts)
+            folder = folders.Cast(Of Outlook.MAPIFolder).First(Function(f) f.Name = part)
+            folders = folder.Folders
         Next
         Return folder
     End Function

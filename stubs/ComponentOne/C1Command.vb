@@ -1,5 +1,7 @@
 ' Stand-in for ComponentOne's C1Command docking tabs (not served here): the members that
 ' AutoPrintProp's designers set and its code calls, on the WinForms controls they resemble.
+Imports System.ComponentModel
+
 Namespace C1.Win.C1Command
 
     Public Enum VisualStyle
@@ -15,7 +17,7 @@ Namespace C1.Win.C1Command
     ''' <summary>A tab control with the vendor's style settings.</summary>
     Public Class C1DockingTab
         Inherits TabControl
-        Implements System.ComponentModel.ISupportInitialize
+        Implements ISupportInitialize
 
         Public Property TabsSpacing As Integer
         Public Property TabStyle As TabStyleEnum
@@ -27,10 +29,7 @@ Namespace C1.Win.C1Command
         Public Sub ScrollToSelectedTab()
         End Sub
 
-        Public Sub BeginInit() Implements System.ComponentModel.ISupportInitialize.BeginInit
-        End Sub
-
-        Public Sub EndInit() Implements System.ComponentModel.ISupportInitialize.EndInit
+        Private Sub Init() Implements ISupportInitialize.BeginInit, ISupportInitialize.EndInit
         End Sub
     End Class
 

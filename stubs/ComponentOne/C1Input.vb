@@ -1,5 +1,7 @@
 ' Stand-in for ComponentOne's C1Input controls (not served here): the members that
 ' AutoPrintProp's designers set and its code calls, on the WinForms controls they resemble.
+Imports System.ComponentModel
+
 Namespace C1.Win.C1Input
 
     Public Enum VisualStyle
@@ -9,31 +11,25 @@ Namespace C1.Win.C1Input
 
     ''' <summary>A button with the vendor's style setting.</summary>
     Public Class C1Button
-        Inherits System.Windows.Forms.Button
-        Implements System.ComponentModel.ISupportInitialize
+        Inherits Button
+        Implements ISupportInitialize
 
         Public Property VisualStyleBaseStyle As VisualStyle
 
-        Public Sub BeginInit() Implements System.ComponentModel.ISupportInitialize.BeginInit
-        End Sub
-
-        Public Sub EndInit() Implements System.ComponentModel.ISupportInitialize.EndInit
+        Private Sub Init() Implements ISupportInitialize.BeginInit, ISupportInitialize.EndInit
         End Sub
     End Class
 
     ''' <summary>A text box with the vendor's style settings.</summary>
     Public Class C1TextBox
-        Inherits System.Windows.Forms.TextBox
-        Implements System.ComponentModel.ISupportInitialize
+        Inherits TextBox
+        Implements ISupportInitialize
 
         Public Property TextDetached As Boolean
         Public Property VisualStyle As VisualStyle
         Public Property VisualStyleBaseStyle As VisualStyle
 
-        Public Sub BeginInit() Implements System.ComponentModel.ISupportInitialize.BeginInit
-        End Sub
-
-        Public Sub EndInit() Implements System.ComponentModel.ISupportInitialize.EndInit
+        Private Sub Init() Implements ISupportInitialize.BeginInit, ISupportInitialize.EndInit
         End Sub
     End Class
 

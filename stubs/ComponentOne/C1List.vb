@@ -1,5 +1,8 @@
 ' Stand-in for ComponentOne's C1List controls (not served here): the members that
 ' AutoPrintProp's designers set and its code calls, on the WinForms controls they resemble.
+' C1List and C1Combo declare their common members each: one is a ListBox, the other a ComboBox.
+Imports System.ComponentModel
+
 Namespace C1.Win.C1List
 
     Public Enum DataModeEnum
@@ -20,7 +23,7 @@ Namespace C1.Win.C1List
     ''' <summary>A list box filled item by item through AddItem.</summary>
     Public Class C1List
         Inherits ListBox
-        Implements System.ComponentModel.ISupportInitialize
+        Implements ISupportInitialize
 
         Public Property Caption As String
         Public Property DataMode As DataModeEnum
@@ -42,17 +45,14 @@ Namespace C1.Win.C1List
             Items.Clear()
         End Sub
 
-        Public Sub BeginInit() Implements System.ComponentModel.ISupportInitialize.BeginInit
-        End Sub
-
-        Public Sub EndInit() Implements System.ComponentModel.ISupportInitialize.EndInit
+        Private Sub Init() Implements ISupportInitialize.BeginInit, ISupportInitialize.EndInit
         End Sub
     End Class
 
     ''' <summary>A combo box filled item by item through AddItem.</summary>
     Public Class C1Combo
         Inherits ComboBox
-        Implements System.ComponentModel.ISupportInitialize
+        Implements ISupportInitialize
 
         Public Property Caption As String
         Public Property DataMode As DataModeEnum
@@ -78,10 +78,7 @@ Namespace C1.Win.C1List
             Items.Clear()
         End Sub
 
-        Public Sub BeginInit() Implements System.ComponentModel.ISupportInitialize.BeginInit
-        End Sub
-
-        Public Sub EndInit() Implements System.ComponentModel.ISupportInitialize.EndInit
+        Private Sub Init() Implements ISupportInitialize.BeginInit, ISupportInitialize.EndInit
         End Sub
     End Class
 

@@ -36,31 +36,11 @@
 ' MailItem.PrintOut prints nothing: it adds one line to OutlookStandIn.txt in the temp folder
 ' (Path.GetTempPath(), /tmp/OutlookStandIn.txt on Linux):
 '   <time> TAB PrintOut TAB <folder path> TAB <subject> TAB <sender address>
-' MailItem.SaveAs writes the mail as HTML (olHTML, olMHTML), plain text (olTXT), or else in the
-' mail.txt format.
 Imports System.IO
 Imports System.Runtime.InteropServices
 Imports System.Text
 
 Namespace Microsoft.Office.Interop.Outlook
-
-    Public Enum OlSaveAsType
-        olTXT = 0
-        olRTF = 1
-        olTemplate = 2
-        olMSG = 3
-        olDoc = 4
-        olHTML = 5
-        olVCard = 6
-        olVCal = 7
-        olICal = 8
-        olMSGUnicode = 9
-        olMHTML = 10
-    End Enum
-
-    Public Enum OlDefaultFolders
-        olFolderInbox = 6
-    End Enum
 
     ''' <summary>Outlook itself: its mail store is the folder described at the top of this file.</summary>
     Public Class Application
@@ -79,66 +59,40 @@ Namespace Microsoft.Office.Interop.Outlook
 
         ''' <summary>The only namespace Outlook has: "MAPI".</summary>
         Public Function GetNamespace(ByVal type As String) As [NameSpace]
-            If Not String.Equals(type, "MAPI", StringComparison.OrdinalIgnoreCase) Then
-                Throw New COMException("The namespace " & type & " is not supported.")
-            End If
             Return m_session
         End Function
-
-        Public ReadOnly Property Session As [NameSpace]
-            Get
-                Return m_session
-            End Get
-        End Property
     End Class
 
     Public Class [NameSpace]
         Private Const MAPI_E_NOT_FOUND As Integer = &H8004010F
-
-        ''' <summary>The folder that holds the stores (OUTLOOK_STORE).</summary>
-        Public ReadOnly Property StoreFolder As String
+        Private ReadOnly m_storeFolder As String
 
         Friend Sub New(ByVal folder As String)
-            StoreFolder = folder
+            m_storeFolder = folder
         End Sub
 
-        ''' <summary>The stores: each one is the top folder of its folder tree.</summary>
+        ''' <summary>The stores: each one is the top folder of its folder tree (none while the store folder is missing).</summary>
         Public ReadOnly Property Folders As Folders
             Get
-                Dim stores As New List(Of MAPIFolder)
-                If Directory.Exists(StoreFolder) Then
-                    For Each dir As String In SortedDirectories(StoreFolder)
-                        stores.Add(New MAPIFolder(dir, Nothing))
-                    Next
-                End If
-                Return New Folders(stores)
+                Dim dirs As String() = If(Directory.Exists(m_storeFolder), SortedDirectories(m_storeFolder), New String() {})
+                Return New Folders(dirs.Select(Function(d) New MAPIFolder(d, Nothing)))
             End Get
         End Property
 
-        Public ReadOnly Property Categories As Categories
+        Public ReadOnly Property Categories As OutlookCollection(Of NamedItem)
             Get
-                Dim names As New List(Of String)
-                Dim listFile As String = Path.Combine(StoreFolder, "categories.txt")
-                If File.Exists(listFile) Then
-                    For Each line As String In File.ReadAllLines(listFile)
-                        If line.Trim <> "" Then names.Add(line.Trim)
-                    Next
-                Else
-                    names.AddRange({"Red Category", "Orange Category", "Yellow Category", "Green Category", "Blue Category", "Purple Category"})
-                End If
-                Return New Categories(names)
+                Dim listFile As String = Path.Combine(m_storeFolder, "categories.txt")
+                Dim names As IEnumerable(Of String) = {"Red Category", "Orange Category", "Yellow Category", "Green Category", "Blue Category", "Purple Category"}
+                If File.Exists(listFile) Then names = File.ReadAllLines(listFile).Select(Function(l) l.Trim).Where(Function(l) l <> "")
+                Return New OutlookCollection(Of NamedItem)(names.Select(Function(n) New NamedItem(n)))
             End Get
         End Property
 
-        Public ReadOnly Property CurrentUser As Recipient
+        Public ReadOnly Property CurrentUser As NamedItem
             Get
-                Dim ownerFile As String = Path.Combine(StoreFolder, "owner.txt")
-                Dim owner As String = Environment.UserName
-                If File.Exists(ownerFile) Then
-                    Dim lines As String() = File.ReadAllLines(ownerFile)
-                    If lines.Length > 0 AndAlso lines(0).Trim <> "" Then owner = lines(0).Trim
-                End If
-                Return New Recipient(owner)
+                Dim ownerFile As String = Path.Combine(m_storeFolder, "owner.txt")
+                Dim owner As String = If(File.Exists(ownerFile), File.ReadLines(ownerFile).FirstOrDefault & "", "").Trim
+                Return New NamedItem(If(owner = "", Environment.UserName, owner))
             End Get
         End Property
 
@@ -147,9 +101,8 @@ Namespace Microsoft.Office.Interop.Outlook
         ''' error when there is none.
         ''' </summary>
         Public Function GetFolderFromID(ByVal entryIDFolder As String, Optional ByVal entryIDStore As Object = Nothing) As MAPIFolder
-            Dim storeId As String = If(entryIDStore Is Nothing, "", CStr(entryIDStore))
             For Each store As MAPIFolder In Folders
-                If storeId = "" OrElse store.StoreID = storeId Then
+                If entryIDStore Is Nothing OrElse store.StoreID = CStr(entryIDStore) Then
                     Dim found As MAPIFolder = FindById(store, entryIDFolder)
                     If found IsNot Nothing Then Return found
                 End If
@@ -173,17 +126,8 @@ Namespace Microsoft.Office.Interop.Outlook
         End Function
     End Class
 
-    Public Class Recipient
-        Public ReadOnly Property Name As String
-        Public ReadOnly Property Address As String
-
-        Friend Sub New(ByVal theName As String)
-            Name = theName
-            Address = theName
-        End Sub
-    End Class
-
-    Public Class Category
+    ''' <summary>What the page reads of a Recipient (NameSpace.CurrentUser) and of a Category: the name.</summary>
+    Public Class NamedItem
         Public ReadOnly Property Name As String
 
         Friend Sub New(ByVal theName As String)
@@ -191,15 +135,14 @@ Namespace Microsoft.Office.Interop.Outlook
         End Sub
     End Class
 
-    Public Class Categories
+    ''' <summary>What Outlook's collections share: Count, Item by position from 1, For Each.</summary>
+    Public Class OutlookCollection(Of T)
         Implements IEnumerable
 
-        Private ReadOnly m_list As New List(Of Category)
+        Protected m_list As List(Of T)
 
-        Friend Sub New(ByVal names As IEnumerable(Of String))
-            For Each n As String In names
-                m_list.Add(New Category(n))
-            Next
+        Friend Sub New(ByVal list As IEnumerable(Of T))
+            m_list = list.ToList
         End Sub
 
         Public ReadOnly Property Count As Integer
@@ -208,17 +151,36 @@ Namespace Microsoft.Office.Interop.Outlook
             End Get
         End Property
 
-        ''' <summary>By position from 1, or by name.</summary>
-        Default Public ReadOnly Property Item(ByVal index As Object) As Category
+        Default Public ReadOnly Property Item(ByVal index As Integer) As T
             Get
-                If TypeOf index Is String Then Return m_list.First(Function(c) c.Name = CStr(index))
-                Return m_list(CInt(index) - 1)
+                Return m_list(index - 1)
             End Get
         End Property
 
         Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
             Return m_list.GetEnumerator()
         End Function
+    End Class
+
+    Public Class Folders
+        Inherits OutlookCollection(Of MAPIFolder)
+
+        Friend Sub New(ByVal list As IEnumerable(Of MAPIFolder))
+            MyBase.New(list)
+        End Sub
+    End Class
+
+    Public Class Items
+        Inherits OutlookCollection(Of Object)
+
+        Friend Sub New(ByVal list As IEnumerable(Of Object))
+            MyBase.New(list)
+        End Sub
+
+        ''' <summary>The page sorts only by "[ReceivedTime]", ascending: the order this gives.</summary>
+        Public Sub Sort(ByVal [property] As String, ByVal descending As Boolean)
+            m_list = m_list.OrderBy(Function(m) CType(m, MailItem).ReceivedTime).ToList
+        End Sub
     End Class
 
     ''' <summary>An Outlook folder: a folder on disk that holds no mail.txt.</summary>
@@ -239,14 +201,14 @@ Namespace Microsoft.Office.Interop.Outlook
 
         Public ReadOnly Property EntryID As String
             Get
-                Return IdFile(m_dir, "entryid.txt")
+                Return IdFile("entryid.txt")
             End Get
         End Property
 
         Public ReadOnly Property StoreID As String
             Get
                 If m_parent IsNot Nothing Then Return m_parent.StoreID
-                Return IdFile(m_dir, "storeid.txt")
+                Return IdFile("storeid.txt")
             End Get
         End Property
 
@@ -258,120 +220,33 @@ Namespace Microsoft.Office.Interop.Outlook
             End Get
         End Property
 
-        Public ReadOnly Property Parent As Object
-            Get
-                Return m_parent
-            End Get
-        End Property
-
         Public ReadOnly Property Folders As Folders
             Get
-                Dim list As New List(Of MAPIFolder)
-                For Each dir As String In [NameSpace].SortedDirectories(m_dir)
-                    If Not File.Exists(Path.Combine(dir, MailItem.HeaderFileName)) Then list.Add(New MAPIFolder(dir, Me))
-                Next
-                Return New Folders(list)
+                Return New Folders(Children(False).Select(Function(d) New MAPIFolder(d, Me)))
             End Get
         End Property
 
         ''' <summary>The mails of this folder, read anew at each call, in the order of their folder names.</summary>
         Public ReadOnly Property Items As Items
             Get
-                Dim list As New List(Of Object)
-                For Each dir As String In [NameSpace].SortedDirectories(m_dir)
-                    If File.Exists(Path.Combine(dir, MailItem.HeaderFileName)) Then list.Add(New MailItem(dir, Me))
-                Next
-                Return New Items(list)
+                Return New Items(Children(True).Select(Function(d) CObj(New MailItem(d, Me))))
             End Get
         End Property
+
+        ''' <summary>The folders within: those holding a mail.txt (mails) or the others (folders).</summary>
+        Private Function Children(ByVal mails As Boolean) As IEnumerable(Of String)
+            Return [NameSpace].SortedDirectories(m_dir).Where(Function(d) File.Exists(Path.Combine(d, MailItem.HeaderFileName)) = mails)
+        End Function
 
         ''' <summary>The ID kept in the file; a new one is made (and kept) when the file is missing or empty.</summary>
-        Private Shared Function IdFile(ByVal dir As String, ByVal fileName As String) As String
-            Dim idPath As String = Path.Combine(dir, fileName)
-            If File.Exists(idPath) Then
-                Dim id As String = File.ReadAllText(idPath).Trim
-                If id <> "" Then Return id
+        Private Function IdFile(ByVal fileName As String) As String
+            Dim idPath As String = Path.Combine(m_dir, fileName)
+            Dim id As String = If(File.Exists(idPath), File.ReadAllText(idPath).Trim, "")
+            If id = "" Then
+                id = "00000000" & Guid.NewGuid.ToString("N").ToUpperInvariant
+                File.WriteAllText(idPath, id & Environment.NewLine)
             End If
-            Dim newId As String = "00000000" & Guid.NewGuid.ToString("N").ToUpperInvariant
-            File.WriteAllText(idPath, newId & Environment.NewLine)
-            Return newId
-        End Function
-    End Class
-
-    Public Class Folders
-        Implements IEnumerable
-
-        Private ReadOnly m_list As List(Of MAPIFolder)
-
-        Friend Sub New(ByVal list As List(Of MAPIFolder))
-            m_list = list
-        End Sub
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return m_list.Count
-            End Get
-        End Property
-
-        ''' <summary>By position from 1, or by name (an error when there is no such folder, as in Outlook).</summary>
-        Default Public ReadOnly Property Item(ByVal index As Object) As MAPIFolder
-            Get
-                If TypeOf index Is String Then
-                    Dim found As MAPIFolder = m_list.FirstOrDefault(Function(f) String.Equals(f.Name, CStr(index), StringComparison.OrdinalIgnoreCase))
-                    If found Is Nothing Then Throw New COMException("The attempted operation failed. An object could not be found.")
-                    Return found
-                End If
-                Return m_list(CInt(index) - 1)
-            End Get
-        End Property
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return m_list.GetEnumerator()
-        End Function
-    End Class
-
-    Public Class Items
-        Implements IEnumerable
-
-        Private m_list As List(Of Object)
-
-        Friend Sub New(ByVal list As List(Of Object))
-            m_list = list
-        End Sub
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return m_list.Count
-            End Get
-        End Property
-
-        ''' <summary>By position from 1, in the order of the last Sort.</summary>
-        Default Public ReadOnly Property Item(ByVal index As Object) As Object
-            Get
-                Return m_list(CInt(index) - 1)
-            End Get
-        End Property
-
-        ''' <summary>Sorts this collection by "[ReceivedTime]" or "[Subject]".</summary>
-        Public Sub Sort(ByVal [property] As String, Optional ByVal descending As Object = False)
-            Dim key As Func(Of Object, Object)
-            Select Case [property].Trim("["c, "]"c).ToLowerInvariant
-                Case "receivedtime"
-                    key = Function(m) CType(m, MailItem).ReceivedTime
-                Case "subject"
-                    key = Function(m) CType(m, MailItem).Subject
-                Case Else
-                    Throw New COMException("The property """ & [property] & """ cannot be used to sort.")
-            End Select
-            If CBool(descending) Then
-                m_list = m_list.OrderByDescending(key).ToList
-            Else
-                m_list = m_list.OrderBy(key).ToList
-            End If
-        End Sub
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return m_list.GetEnumerator()
+            Return id
         End Function
     End Class
 
@@ -388,8 +263,7 @@ Namespace Microsoft.Office.Interop.Outlook
         Friend Sub New(ByVal dir As String, ByVal folder As MAPIFolder)
             m_dir = dir
             m_folder = folder
-            Dim text As String = File.ReadAllText(HeaderFile).Replace(vbCrLf, vbLf)
-            Dim lines As String() = text.Split(ControlChars.Lf)
+            Dim lines As String() = File.ReadAllText(HeaderFile).Replace(vbCrLf, vbLf).Split(ControlChars.Lf)
             Dim i As Integer = 0
             Do While i < lines.Length AndAlso lines(i).Trim <> ""
                 Dim colon As Integer = lines(i).IndexOf(":"c)
@@ -453,17 +327,11 @@ Namespace Microsoft.Office.Interop.Outlook
         Public Property Categories As String
         Public Property UnRead As Boolean
 
-        Public ReadOnly Property Parent As Object
-            Get
-                Return m_folder
-            End Get
-        End Property
-
-        Public ReadOnly Property Attachments As Attachments
+        Public ReadOnly Property Attachments As OutlookCollection(Of Attachment)
             Get
                 Dim files As String() = Directory.GetFiles(m_dir).Where(Function(f) Path.GetFileName(f) <> HeaderFileName).ToArray
                 Array.Sort(files, StringComparer.Ordinal)
-                Return New Attachments(files)
+                Return New OutlookCollection(Of Attachment)(files.Select(Function(f) New Attachment(f)))
             End Get
         End Property
 
@@ -488,85 +356,20 @@ Namespace Microsoft.Office.Interop.Outlook
         Public Sub PrintOut()
             Dim line As String = Format(Now, "yyyy-MM-dd HH:mm:ss") & vbTab & "PrintOut" & vbTab & m_folder.FolderPath &
                 vbTab & Subject & vbTab & SenderEmailAddress
-            SyncLock GetType(MailItem)
-                File.AppendAllText(Path.Combine(Path.GetTempPath(), "OutlookStandIn.txt"), line & Environment.NewLine)
-            End SyncLock
+            File.AppendAllText(Path.Combine(Path.GetTempPath(), "OutlookStandIn.txt"), line & Environment.NewLine)
         End Sub
-
-        ''' <summary>Writes the mail to the file: HTML, plain text, or else the mail.txt format.</summary>
-        Public Sub SaveAs(ByVal path As String, Optional ByVal type As Object = Nothing)
-            Dim format As OlSaveAsType = If(type Is Nothing, OlSaveAsType.olMSG, CType(CInt(type), OlSaveAsType))
-            Dim header As String() = {"From: " & SenderName & " <" & SenderEmailAddress & ">", "Sent: " & ReceivedTime.ToString("F"),
-                                      "To: " & [To], "Subject: " & Subject}
-            Select Case format
-                Case OlSaveAsType.olHTML, OlSaveAsType.olMHTML
-                    Dim html As New StringBuilder("<html><head><meta charset=""utf-8""><title>" & Net.WebUtility.HtmlEncode(Subject) & "</title></head><body>")
-                    For Each line As String In header
-                        html.Append("<div>" & Net.WebUtility.HtmlEncode(line) & "</div>")
-                    Next
-                    html.Append("<hr><pre>" & Net.WebUtility.HtmlEncode(Body) & "</pre></body></html>")
-                    File.WriteAllText(path, html.ToString)
-                Case OlSaveAsType.olTXT
-                    File.WriteAllText(path, String.Join(Environment.NewLine, header) & Environment.NewLine & Environment.NewLine & Body)
-                Case Else
-                    File.Copy(HeaderFile, path, True)
-            End Select
-        End Sub
-    End Class
-
-    Public Class Attachments
-        Implements IEnumerable
-
-        Private ReadOnly m_list As New List(Of Attachment)
-
-        Friend Sub New(ByVal files As String())
-            For i As Integer = 0 To files.Length - 1
-                m_list.Add(New Attachment(files(i), i + 1))
-            Next
-        End Sub
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return m_list.Count
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(ByVal index As Object) As Attachment
-            Get
-                Return m_list(CInt(index) - 1)
-            End Get
-        End Property
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return m_list.GetEnumerator()
-        End Function
     End Class
 
     Public Class Attachment
         Private ReadOnly m_file As String
 
-        Friend Sub New(ByVal file As String, ByVal position As Integer)
+        Friend Sub New(ByVal file As String)
             m_file = file
-            Index = position
         End Sub
-
-        Public ReadOnly Property Index As Integer
 
         Public ReadOnly Property FileName As String
             Get
                 Return Path.GetFileName(m_file)
-            End Get
-        End Property
-
-        Public ReadOnly Property DisplayName As String
-            Get
-                Return FileName
-            End Get
-        End Property
-
-        Public ReadOnly Property Size As Integer
-            Get
-                Return CInt(New FileInfo(m_file).Length)
             End Get
         End Property
 
