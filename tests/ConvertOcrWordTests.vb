@@ -196,6 +196,39 @@ Public Class ConvertOcrWordTests
 
     <Fact>
     Public Sub WordPrintsAnHtmFileWithTheSavedPageAndPrinterSettings()
+        Dim line As String = PrintWithWord(PageSettingsXml(landscape:=True, left:=40, right:=50, top:=60, bottom:=70,
+                                                           printer:="PDF", copies:=2, collate:=True, fromPage:=2, toPage:=3))
+        Assert.Contains("Printer=PDF;", line)
+        Assert.Contains("TopMargin=60;", line)
+        Assert.Contains("BottomMargin=70;", line)
+        Assert.Contains("LeftMargin=40;", line)
+        Assert.Contains("RightMargin=50;", line)
+        Assert.Contains("Orientation=wdOrientLandscape;", line)
+        Assert.Contains("Range=wdPrintRangeOfPages;", line)
+        Assert.Contains("Copies=2;", line)
+        Assert.Contains("Pages=2-3;", line)
+        Assert.Contains("Collate=True;", line)
+        Assert.Contains("ReadOnly=True", line)
+    End Sub
+
+    <Fact>
+    Public Sub WordPrintsPortraitWithAllPagesWhenThatIsSaved()
+        Dim line As String = PrintWithWord(PageSettingsXml(landscape:=False, left:=25, right:=35, top:=45, bottom:=55,
+                                                           printer:="PDF", copies:=1, collate:=False, fromPage:=0, toPage:=0,
+                                                           printRange:="AllPages"))
+        Assert.Contains("TopMargin=45; BottomMargin=55; LeftMargin=25; RightMargin=35;", line)
+        Assert.Contains("Orientation=wdOrientPortrait;", line)
+        Assert.Contains("Range=wdPrintAllDocument;", line)
+        Assert.Contains("Copies=1;", line)
+        Assert.Contains("Pages=0-0;", line)
+        Assert.Contains("Collate=False;", line)
+    End Sub
+
+    ''' <summary>
+    ''' Prints an .htm file with PrintStyle Word under these saved page settings (put back after)
+    ''' and returns the Word stand-in's line for it, once the job ended well and left the file.
+    ''' </summary>
+    Private Shared Function PrintWithWord(ByVal pageSettings As String) As String
         Dim folder As String = NewWorkDir()
         Dim htm As String = Path.Combine(folder, "page_" & Path.GetFileName(folder) & ".htm")
         File.WriteAllText(htm, "<html><body><p>Hello from the test</p></body></html>")
@@ -203,60 +236,15 @@ Public Class ConvertOcrWordTests
         Dim before As String = If(File.Exists(settingsFile), File.ReadAllText(settingsFile), Nothing)
         Try
             Directory.CreateDirectory(Path.GetDirectoryName(settingsFile))
-            File.WriteAllText(settingsFile, PageSettingsXml(landscape:=True, left:=40, right:=50, top:=60, bottom:=70,
-                                                            printer:="PDF", copies:=2, collate:=True, fromPage:=2, toPage:=3))
+            File.WriteAllText(settingsFile, pageSettings)
             Dim request As String = WriteRequest(folder, htm, "Word", Section)
             Assert.Equal(0, RunPrintHelper(request))
-
-            Dim line As String = WordLineFor(htm)
-            Assert.NotNull(line)
-            Assert.Contains("File=" & htm & ";", line)
-            Assert.Contains("Printer=PDF;", line)
-            Assert.Contains("TopMargin=60;", line)
-            Assert.Contains("BottomMargin=70;", line)
-            Assert.Contains("LeftMargin=40;", line)
-            Assert.Contains("RightMargin=50;", line)
-            Assert.Contains("Orientation=wdOrientLandscape;", line)
-            Assert.Contains("Range=wdPrintRangeOfPages;", line)
-            Assert.Contains("Copies=2;", line)
-            Assert.Contains("Pages=2-3;", line)
-            Assert.Contains("Collate=True;", line)
-            Assert.Contains("ReadOnly=True", line)
             Assert.Contains("PrintHTMLW" & vbTab & "INFO" & vbTab & "Successfully printed " & htm, LogText())
             Assert.False(File.Exists(request))
             Assert.True(File.Exists(htm), "the HTML file is left as it was")
-        Finally
-            If before Is Nothing Then
-                File.Delete(settingsFile)
-            Else
-                File.WriteAllText(settingsFile, before)
-            End If
-        End Try
-    End Sub
-
-    <Fact>
-    Public Sub WordPrintsPortraitWithAllPagesWhenThatIsSaved()
-        Dim folder As String = NewWorkDir()
-        Dim htm As String = Path.Combine(folder, "portrait_" & Path.GetFileName(folder) & ".htm")
-        File.WriteAllText(htm, "<html><body>Portrait</body></html>")
-        Dim settingsFile As String = AppDataFile("PageSettings.xml")
-        Dim before As String = If(File.Exists(settingsFile), File.ReadAllText(settingsFile), Nothing)
-        Try
-            Directory.CreateDirectory(Path.GetDirectoryName(settingsFile))
-            File.WriteAllText(settingsFile, PageSettingsXml(landscape:=False, left:=25, right:=35, top:=45, bottom:=55,
-                                                            printer:="PDF", copies:=1, collate:=False, fromPage:=0, toPage:=0,
-                                                            printRange:="AllPages"))
-            Dim request As String = WriteRequest(folder, htm, "Word", Section)
-            Assert.Equal(0, RunPrintHelper(request))
-
             Dim line As String = WordLineFor(htm)
             Assert.NotNull(line)
-            Assert.Contains("TopMargin=45; BottomMargin=55; LeftMargin=25; RightMargin=35;", line)
-            Assert.Contains("Orientation=wdOrientPortrait;", line)
-            Assert.Contains("Range=wdPrintAllDocument;", line)
-            Assert.Contains("Copies=1;", line)
-            Assert.Contains("Pages=0-0;", line)
-            Assert.Contains("Collate=False;", line)
+            Return line
         Finally
             If before Is Nothing Then
                 File.Delete(settingsFile)
@@ -264,7 +252,7 @@ Public Class ConvertOcrWordTests
                 File.WriteAllText(settingsFile, before)
             End If
         End Try
-    End Sub
+    End Function
 
     ' ---------------------------------------------------------------- helpers
 
