@@ -113,6 +113,18 @@ Public Class PrintTests
         Assert.Contains("Page 1", OcrPage(printed, 1))
         Assert.Contains("Page 3", OcrPage(printed, 2))
     End Sub
+
+    <Fact>
+    Public Sub P3_AutoPrintProPageRange()
+        Dim folder As String = NewWorkDir()
+        Dim token As String = NewToken("p3range")
+        Dim pdf As String = Path.Combine(folder, token & ".pdf")
+        MakePdf(pdf, New Size(612, 792), New Size(612, 792), New Size(612, 792))
+        UsePerPrinterSettings("AutoPrintPro", "PDFPageTypes", "0", "PDFPageFrom", "2", "PDFPageTo", "3")
+        Dim printed As String = PrintRequest(WriteRequest(folder, pdf, "Basic", section:="AutoPrintPro"), token)
+        Assert.Equal(2, PdfPageSizes(printed).Count)
+        Assert.Contains("Page 2", OcrPage(printed, 1))
+    End Sub
 #End Region
 
 #Region "P4: image"
