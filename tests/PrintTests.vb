@@ -119,11 +119,14 @@ Public Class PrintTests
         Dim folder As String = NewWorkDir()
         Dim token As String = NewToken("p3range")
         Dim pdf As String = Path.Combine(folder, token & ".pdf")
-        MakePdf(pdf, New Size(612, 792), New Size(612, 792), New Size(612, 792))
+        MakePdf(pdf, New Size(612, 792), New Size(792, 612), New Size(612, 792), New Size(612, 792))
         UsePerPrinterSettings("AutoPrintPro", "PDFPageTypes", "0", "PDFPageFrom", "2", "PDFPageTo", "3")
         Dim printed As String = PrintRequest(WriteRequest(folder, pdf, "Basic", section:="AutoPrintPro"), token)
-        Assert.Equal(2, PdfPageSizes(printed).Count)
+        Dim sizes As List(Of SizeF) = PdfPageSizes(printed)
+        Assert.Equal(2, sizes.Count)
         Assert.Contains("Page 2", OcrPage(printed, 1))
+        Assert.True(sizes(0).Width > sizes(0).Height, "page 2 (landscape) on a landscape sheet")
+        Assert.True(sizes(1).Width < sizes(1).Height, "page 3 (portrait) on a portrait sheet")
     End Sub
 #End Region
 

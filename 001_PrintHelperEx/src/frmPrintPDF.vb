@@ -317,8 +317,9 @@ PROC_ERR:
 
         iLineNumb = 8
         ' QueryPageSettings uses m_currentPage as a zero-based index into the viewer's images, one
-        ' step per printed page, so it must be reset before each job.
+        ' step per printed page, so it must start at the first printed page before each job.
         m_currentPage = 0
+        If m_imagePrintDocument.PrinterSettings.PrintRange = Printing.PrintRange.SomePages Then m_currentPage = iPDFPageFrom - 1
         Call m_imagePrintDocument.Print()
 
         WriteToLog("AtalasoftPrintPDF", "Successfully completed submission of PDF print job")
