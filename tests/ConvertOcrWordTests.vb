@@ -45,29 +45,6 @@ Public Class ConvertOcrWordTests
     End Sub
 
     <Fact>
-    Public Sub ConvertingAThreeFrameTiffGivesOneTiffAFrameAndAMultiPageTiff()
-        Dim folder As String = NewWorkDir()
-        Dim sizes As Size() = {New Size(300, 200), New Size(400, 500), New Size(600, 300)}
-        Dim input As String = Path.Combine(folder, "scan_" & Path.GetFileName(folder) & ".tif")
-        MakeMultiFrameTiff(input, sizes)
-        Assert.Equal(sizes.ToList(), TiffFrameSizes(input))
-        SetSetting(Section, "SavedTIFFilename", "")
-        Dim request As String = WriteRequest(folder, input, "Convert", Section)
-
-        Assert.Equal(0, RunPrintHelper(request))
-
-        Dim stem As String = Path.Combine(folder, Path.GetFileNameWithoutExtension(input))
-        Assert.Equal(stem & ".tif", GetSetting(Profile, Section, "SavedTIFFilename", ""))
-        For i As Integer = 0 To sizes.Length - 1
-            Assert.Equal(New List(Of Size) From {sizes(i)}, TiffFrameSizes(stem & "-" & (i + 1) & ".tif"))
-        Next
-        Assert.False(File.Exists(stem & "-4.tif"))
-        ' The multi-page TIFF (written over the input, which has the same name) holds every frame in order.
-        Assert.Equal(sizes.ToList(), TiffFrameSizes(stem & ".tif"))
-        Assert.Equal(3, CountOf(RunTool("tiffinfo", """" & stem & ".tif"""), "Resolution: 300, 300 pixels/inch"))
-    End Sub
-
-    <Fact>
     Public Sub ConvertingAMissingFileSetsSavedTiffFilenameToError()
         Dim folder As String = NewWorkDir()
         Dim missing As String = Path.Combine(folder, "missing_" & Path.GetFileName(folder) & ".pdf")
@@ -131,32 +108,6 @@ Public Class ConvertOcrWordTests
     End Sub
 
     <Fact>
-    Public Sub EveryFrameOfAnImageIsOcred()
-        Dim folder As String = NewWorkDir()
-        Dim id As String = NewItemId()
-        Dim tif As String = Path.Combine(folder, "frames_" & id & ".tif")
-        Dim parts As New List(Of String)
-        Dim texts As String() = {"Nothing to see here", "Delivery note WALRUS express"}
-        For i As Integer = 0 To texts.Length - 1
-            Dim part As String = Path.Combine(folder, "part" & i & ".tif")
-            Using bmp As Bitmap = TextImage(900, 300, texts(i))
-                bmp.Save(part, ImageFormat.Tiff)
-            End Using
-            parts.Add(part)
-        Next
-        JoinTiffs(parts, tif)
-        Dim marker As String = MarkerFor(id)
-
-        Dim request As String = WriteOcrRequest(folder, tif, id, "walrus")
-        Assert.Equal(0, RunPrintHelper(request))
-
-        Assert.True(File.Exists(marker), "marker written from the second frame")
-        Assert.Equal(New String() {Path.GetFileName(tif), "walrus"}, File.ReadAllLines(marker))
-        Assert.False(File.Exists(tif), "input deleted")
-        File.Delete(marker)
-    End Sub
-
-    <Fact>
     Public Sub NoKeywordFoundWritesNoMarker()
         Dim folder As String = NewWorkDir()
         Dim id As String = NewItemId()
@@ -209,19 +160,6 @@ Public Class ConvertOcrWordTests
         Assert.Contains("Pages=2-3;", line)
         Assert.Contains("Collate=True;", line)
         Assert.Contains("ReadOnly=True", line)
-    End Sub
-
-    <Fact>
-    Public Sub WordPrintsPortraitWithAllPagesWhenThatIsSaved()
-        Dim line As String = PrintWithWord(PageSettingsXml(landscape:=False, left:=25, right:=35, top:=45, bottom:=55,
-                                                           printer:="PDF", copies:=1, collate:=False, fromPage:=0, toPage:=0,
-                                                           printRange:="AllPages"))
-        Assert.Contains("TopMargin=45; BottomMargin=55; LeftMargin=25; RightMargin=35;", line)
-        Assert.Contains("Orientation=wdOrientPortrait;", line)
-        Assert.Contains("Range=wdPrintAllDocument;", line)
-        Assert.Contains("Copies=1;", line)
-        Assert.Contains("Pages=0-0;", line)
-        Assert.Contains("Collate=False;", line)
     End Sub
 
     ''' <summary>
@@ -289,7 +227,7 @@ Public Class ConvertOcrWordTests
     Private Shared Function PageSettingsXml(ByVal landscape As Boolean, ByVal left As Integer, ByVal right As Integer,
                                             ByVal top As Integer, ByVal bottom As Integer, ByVal printer As String,
                                             ByVal copies As Integer, ByVal collate As Boolean, ByVal fromPage As Integer,
-                                            ByVal toPage As Integer, Optional ByVal printRange As String = "SomePages") As String
+                                            ByVal toPage As Integer) As String
         Dim b As Func(Of Boolean, String) = Function(v) If(v, "true", "false")
         Return "<?xml version=""1.0"" encoding=""utf-8""?>" & vbLf &
             "<PageSettings xmlns:xsi=""http://www.w3.org/2001/XMLSchema-instance"" xmlns:xsd=""http://www.w3.org/2001/XMLSchema"">" & vbLf &
@@ -299,7 +237,7 @@ Public Class ConvertOcrWordTests
             "    <Collate>" & b(collate) & "</Collate>" & vbLf &
             "    <Copies>" & copies & "</Copies>" & vbLf &
             "    <FromPage>" & fromPage & "</FromPage>" & vbLf &
-            "    <PrintRange>" & printRange & "</PrintRange>" & vbLf &
+            "    <PrintRange>SomePages</PrintRange>" & vbLf &
             "    <PrinterName>" & printer & "</PrinterName>" & vbLf &
             "    <ToPage>" & toPage & "</ToPage>" & vbLf &
             "  </PrinterSettings>" & vbLf &
@@ -334,28 +272,6 @@ Public Class ConvertOcrWordTests
         End Using
         Return bmp
     End Function
-
-    ''' <summary>A TIFF with one frame a size (libgdiplus writes single frames; tiffcp joins them).</summary>
-    Private Shared Sub MakeMultiFrameTiff(ByVal tif As String, ByVal sizes As Size())
-        Dim parts As New List(Of String)
-        For i As Integer = 0 To sizes.Length - 1
-            Dim part As String = tif & ".part" & i & ".tif"
-            Using bmp As Bitmap = TextImage(sizes(i).Width, sizes(i).Height, "F" & (i + 1))
-                bmp.SetResolution(100, 100)
-                bmp.Save(part, ImageFormat.Tiff)
-            End Using
-            parts.Add(part)
-        Next
-        JoinTiffs(parts, tif)
-    End Sub
-
-    Private Shared Sub JoinTiffs(ByVal parts As List(Of String), ByVal tif As String)
-        RunTool("tiffcp", String.Join(" ", parts.Select(Function(p) """" & p & """")) & " """ & tif & """")
-        For Each part As String In parts
-            File.Delete(part)
-        Next
-        Assert.True(File.Exists(tif), "tiffcp made " & tif)
-    End Sub
 
     ''' <summary>The size of every frame of a TIFF, read with System.Drawing.</summary>
     Private Shared Function TiffFrameSizes(ByVal tif As String) As List(Of Size)

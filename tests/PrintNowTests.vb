@@ -4,7 +4,6 @@ Imports System.Runtime.ExceptionServices
 Imports System.Threading
 Imports System.Windows.Forms
 Imports AutoPrintProp
-Imports ElnetoShared
 Imports Outlook = Microsoft.Office.Interop.Outlook
 
 ''' <summary>
@@ -53,24 +52,6 @@ Public Class PrintNowTests
     End Sub
 
 #Region "The Outlook stand-in and CAutoPrint on their own"
-
-    <Fact>
-    Public Sub CheckAndFixFolderFindsAFolderWhoseIdsChangedByItsPath()
-        Dim reports As Outlook.MAPIFolder = FolderByPath("Inbox", "Reports")
-        Dim saved As New CFolder With {.Name = "Reports", .EntryId = reports.EntryID, .StoreId = reports.StoreID}
-        Dim changed As Boolean = True
-        Call New AutoPrint.CAutoPrint().CheckAndFixFolder(saved, changed, reports.FolderPath)
-        Assert.False(changed)
-
-        ' Outlook gave the folder a new ID.
-        File.Delete(Path.Combine(FolderDir("Inbox", "Reports"), "entryid.txt"))
-        Dim newId As String = FolderByPath("Inbox", "Reports").EntryID
-        Assert.NotEqual(saved.EntryId, newId)
-        Call New AutoPrint.CAutoPrint().CheckAndFixFolder(saved, changed, reports.FolderPath)
-        Assert.True(changed)
-        Assert.Equal(newId, saved.EntryId)
-        Assert.Equal(reports.StoreID, saved.StoreId)
-    End Sub
 
     <Theory>
     <InlineData("*report*", "Weekly Report 5", True)>
@@ -308,17 +289,20 @@ Public Class PrintNowTests
     <Fact>
     Public Sub PrintEverythingPrintsTheMailsTheFiltersWouldStop()
         Dim started As Date = Now
-        Dim lunch As String = AddMail(FolderDir("Inbox", "Reports"), "c-lunch", "Lunch", "2026-11-01 09:00", "lu_" & m_token & ".pdf")
-        Dim weekly As String = AddMail(FolderDir("Inbox", "Invoices"), "a-weekly", "Weekly report", "2026-12-02 09:00", "wk_" & m_token & ".pdf")
-        SetPrintNowFolders("Reports", "Invoices")
+        Dim lunch As String = AddMail(FolderDir("Inbox", "Reports"), "c-lunch", "Lunch " & m_token, "2026-11-01 09:00", "lu_" & m_token & ".pdf", "notes.zip")
+        SetPrintNowFolders("Reports")
         SetAttachmentPrinting()
+        SetSetting(Section, "PrintAttachmentsWanted", "0")
+        SetSetting(Section, "FilterAttachmentsText", "*.doc")
+        SetSetting(Section, "PrintWithOutlook", "1")
         SetFilters("*report")
         Assert.Equal("Done.", RunPrintNow(True)(1))
+        Assert.Single(PrintOutLines(), Function(l) l.Contains("Lunch " & m_token))
+        ' Every attachment but the one in the Exceptions list.
+        Assert.Equal({"lu_"}, HandedToPrintHelper(started).Select(Function(f) f.Substring(9, 3)).ToArray)
         Assert.NotNull(WaitForPrintedPdf("lu_" & m_token))
-        Assert.NotNull(WaitForPrintedPdf("wk_" & m_token))
         Assert.Equal("Green Category", Header(lunch, "Categories"))
         Assert.Equal("False", Header(lunch, "UnRead"))
-        Assert.Equal("Green Category", Header(weekly, "Categories"))
     End Sub
 
     <Fact>

@@ -17,8 +17,6 @@ Namespace Global.AutoPrint
     Public Class CAutoPrint
         Private Const m_section As String = "AutoPrint"
         Private Const m_friendlyName As String = "Auto Print"
-        ''' <summary>How long one PrintHelperEx run may take before it counts as failed.</summary>
-        Private Const m_printHelperTimeoutMs As Integer = 300000
 
         ''' <summary>
         ''' When folder's EntryId and StoreId no longer find it, looks it up by its saved path
@@ -62,8 +60,10 @@ EH:
 
         ''' <summary>
         ''' Prints the item: nothing when it does not pass the filters (True, itemsPrinted False);
-        ''' else the e-mail and its matching attachments as the settings ask. itemsPrinted is True
-        ''' when something was printed; False comes back when a step failed.
+        ''' else the e-mail and its matching attachments as the settings ask. With "print
+        ''' everything" the filters and What To Print are left aside: the e-mail and every
+        ''' attachment not in the Exceptions list. itemsPrinted is True when something was
+        ''' printed; False comes back when a step failed.
         ''' </summary>
         Public Function Print(ByVal item As Object, ByRef itemsPrinted As Boolean) As Boolean
             On Error GoTo EH
@@ -73,6 +73,7 @@ EH:
             Dim l_attachment As Object
             Dim l_fileName As String
             Dim l_saved As String
+            Dim l_everything As Boolean
             Dim i As Integer
 
             itemsPrinted = False
@@ -82,7 +83,8 @@ EH:
             YSUtil_MakeFullPath(l_tempPath)
 
             l_line = 4
-            If Not CBool(GetSetting(l_title, m_section, "PrintNowPrintEverything", "True")) Then
+            l_everything = CBool(GetSetting(l_title, m_section, "PrintNowPrintEverything", "True"))
+            If Not l_everything Then
                 If Not PassesFilters(item) Then
                     WriteToLog("Print", "Email did not pass filters: " & item.Subject)
                     Return True
@@ -90,7 +92,7 @@ EH:
             End If
 
             l_line = 6
-            If CInt(GetSetting(l_title, m_section, "PrintEmailWanted", "0")) <> 0 Then
+            If l_everything Or CInt(GetSetting(l_title, m_section, "PrintEmailWanted", "0")) <> 0 Then
                 If CInt(GetSetting(l_title, m_section, "PrintWithOutlook", "0")) <> 0 Then
                     l_line = 8
                     WriteToLog("Print", "Printing email with Outlook: " & item.Subject)
@@ -105,19 +107,15 @@ EH:
             End If
 
             l_line = 12
-            If CInt(GetSetting(l_title, m_section, "PrintAttachmentsWanted", "0")) <> 0 Then
+            If l_everything Or CInt(GetSetting(l_title, m_section, "PrintAttachmentsWanted", "0")) <> 0 Then
                 For i = 1 To item.Attachments.Count
                     l_attachment = item.Attachments.Item(i)
                     l_fileName = l_attachment.FileName
-                    If MatchesAnyPattern(l_fileName, GetSetting(l_title, m_section, "FilterAttachmentsText", "*.*")) And
+                    If (l_everything Or MatchesAnyPattern(l_fileName, GetSetting(l_title, m_section, "FilterAttachmentsText", "*.*"))) And
                             Not MatchesAnyPattern(l_fileName, GetSetting(l_title, m_section, "ExceptionsList", "")) Then
                         l_line = 14
                         l_saved = l_tempPath & UniqueName(YSUtil_MakeValidFileName(l_fileName))
                         l_attachment.SaveAsFile(l_saved)
-                        If Not File.Exists(l_saved) Then
-                            YSUtil_MsgBox("Could not save attachment " & l_fileName & " to " & l_saved, MsgBoxStyle.OkOnly, "AutoPrint.Print")
-                            Return False
-                        End If
                         l_line = 16
                         If Not HandToPrintHelper(l_saved) Then Return False
                         itemsPrinted = True
@@ -208,7 +206,7 @@ EH:
         ''' <summary>
         ''' Writes a request for the file, runs PrintHelperEx (built beside this library) on it,
         ''' waits for it and pauses PauseForSeconds. False when it failed: it ended with an error
-        ''' code, did not end in time, kept its request, or logged an error.
+        ''' code, kept its request, or logged an error.
         ''' </summary>
         Private Function HandToPrintHelper(ByVal fileToPrint As String) As Boolean
             On Error GoTo EH
@@ -250,11 +248,7 @@ EH:
 
             l_line = 6
             Using l_run As Process = Process.Start(l_start)
-                If Not l_run.WaitForExit(m_printHelperTimeoutMs) Then
-                    l_run.Kill()
-                    YSUtil_MsgBox("PrintHelperEx did not finish printing " & fileToPrint, MsgBoxStyle.OkOnly, "AutoPrint.HandToPrintHelper")
-                    Return False
-                End If
+                l_run.WaitForExit()
                 If l_run.ExitCode <> 0 Then l_ok = False
             End Using
 
