@@ -44,14 +44,17 @@ Public Class PrintTests
 #End Region
 
 #Region "P2: PDF, built-in method, per-printer settings"
-    <Fact>
-    Public Sub P2_OddPagesOnly()
+    ''' <summary>P2 with BuiltIn, P3 with Basic: the same odd-page removal on both methods.</summary>
+    <Theory>
+    <InlineData("BuiltIn")>
+    <InlineData("Basic")>
+    Public Sub P2_P3_AutoPrintProOddPagesOnly(ByVal printStyle As String)
         Dim folder As String = NewWorkDir()
-        Dim token As String = NewToken("p2odd")
+        Dim token As String = NewToken("odd" & printStyle)
         Dim pdf As String = Path.Combine(folder, token & ".pdf")
         MakePdf(pdf, New Size(612, 792), New Size(612, 792), New Size(612, 792))
         UsePerPrinterSettings("AutoPrintPro", "PDFPageTypes", "1", "PDFPageFrom", "0", "PDFPageTo", "0")
-        Dim printed As String = PrintRequest(WriteRequest(folder, pdf, "BuiltIn", section:="AutoPrintPro"), token)
+        Dim printed As String = PrintRequest(WriteRequest(folder, pdf, printStyle, section:="AutoPrintPro"), token)
         Assert.Equal(2, PdfPageSizes(printed).Count)
         Assert.Contains("Page 1", OcrPage(printed, 1))
         Assert.Contains("Page 3", OcrPage(printed, 2))
@@ -99,19 +102,6 @@ Public Class PrintTests
         Assert.True(sizes(1).Width > sizes(1).Height)
         Assert.True(sizes(2).Width < sizes(2).Height)
         Assert.Contains("Page 2", OcrPage(printed, 2))
-    End Sub
-
-    <Fact>
-    Public Sub P3_AutoPrintProOddPages()
-        Dim folder As String = NewWorkDir()
-        Dim token As String = NewToken("p3odd")
-        Dim pdf As String = Path.Combine(folder, token & ".pdf")
-        MakePdf(pdf, New Size(612, 792), New Size(612, 792), New Size(612, 792))
-        UsePerPrinterSettings("AutoPrintPro", "PDFPageTypes", "1", "PDFPageFrom", "0", "PDFPageTo", "0")
-        Dim printed As String = PrintRequest(WriteRequest(folder, pdf, "Basic", section:="AutoPrintPro"), token)
-        Assert.Equal(2, PdfPageSizes(printed).Count)
-        Assert.Contains("Page 1", OcrPage(printed, 1))
-        Assert.Contains("Page 3", OcrPage(printed, 2))
     End Sub
 
     <Fact>
