@@ -122,6 +122,8 @@ Public Class ConvertOcrWordTests
         Assert.False(File.Exists(marker))
         Assert.Equal("100", GetSetting(Profile, Section, "OCRProgress", ""))
         Assert.False(File.Exists(pdf), "input deleted")
+        ' The OCR text is written beside the input, not over it.
+        Assert.Contains("interest", File.ReadAllText(Path.ChangeExtension(pdf, ".txt")))
         Assert.False(File.Exists(request))
     End Sub
 

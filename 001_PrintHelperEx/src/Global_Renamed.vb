@@ -158,7 +158,7 @@ Module Global_Renamed
             If Not xmlNL Is Nothing Then
                 xmlNode = xmlNL.Item(0)
                 myKeywordList = xmlNL.Item(0).InnerText & ""
-                If Left$(m_fileName, 5) Like "CDATA" Then
+                If Left$(myKeywordList, 5) Like "CDATA" Then
                     myKeywordList = Mid$(myKeywordList, 7, Len(myKeywordList) - 7)
                 End If
             End If
@@ -246,6 +246,7 @@ ExitProc:
         Dim lineNumber As Integer = 2
         FetchPageSettings = Nothing
         Dim tempPageSettings As PageSettings = Nothing
+        Dim srIn As StreamReader = Nothing
         lineNumber = 4
         tempPageSettings = New PageSettings
         Dim mySerializer As New XmlSerializer(tempPageSettings.GetType)
@@ -253,7 +254,7 @@ ExitProc:
         ' AppDataFolder must therefore end with "\", as the default does.
         Dim chooseDevFile As String = YSUtil_GetAppDataFolder() & PrinterXML
         If My.Computer.FileSystem.FileExists(chooseDevFile) Then
-            Dim srIn As New StreamReader(chooseDevFile)
+            srIn = New StreamReader(chooseDevFile)
             Dim objTemp As Object = mySerializer.Deserialize(srIn)
             tempPageSettings = TryCast(objTemp, PageSettings)
             srIn.Close()
@@ -264,6 +265,7 @@ ExitProc:
 ExitProc:
         Dim myMsg As String = "Error occurred at line " & lineNumber & ".  Reason: " & Err.Description
         YSUtil_MsgBox(myMsg, MsgBoxStyle.OkCancel, m_section & ".FetchPageSettings")
+        If Not srIn Is Nothing Then srIn.Close()
         Return FetchPageSettings
     End Function
 
@@ -485,7 +487,7 @@ ExitProc:
                     myWorkspace = Nothing
                     lineNumber = 74
                     myExtension = Path.GetExtension(outputFilename)
-                    myTextFilename = myTempFullPath.Replace(myExtension, ".txt")
+                    myTextFilename = Path.ChangeExtension(myTempFullPath, ".txt")
 
                     Dim myFilename As String = Path.GetFileName(myTempFullPath)
                     lineNumber = 76
@@ -582,7 +584,7 @@ ExitProc:
         Dim keywordTextFileName As String
         Dim keywordFileStream As System.IO.StreamWriter
         Dim lineNumber As Integer = 2
-        Dim myTextStream As System.IO.FileStream
+        Dim myTextStream As System.IO.FileStream = Nothing
         Dim myOutputText As String
         Dim myPdfTextDoc As Atalasoft.Pdf.TextExtract.PdfTextDocument
         Dim myPdfTextReader As Atalasoft.Pdf.TextExtract.PdfTextReader
@@ -642,6 +644,7 @@ ExitProc:
 ExitProc:
         Dim errMsg As String = "Error occurred at line " & lineNumber & ".  Reason: " & Err.Description
         YSUtil_MsgBox(errMsg, MsgBoxStyle.OkCancel, m_section & ".PrintHelperEx.ExtractPDFText")
+        If Not myTextStream Is Nothing Then myTextStream.Close()
         Err.Clear()
         Return myKeywordFile
     End Function
@@ -673,6 +676,7 @@ ExitProc:
             myPDFDocument.Close()
             myPDFDocument.Dispose()
             myPDFDocument = Nothing
+            myInputStream.Close()
         Catch ex As Exception
             Dim errMsg As String = "Error occurred.  Reason: " & ex.Message
             YSUtil_MsgBox(errMsg, MsgBoxStyle.OkCancel, m_section & ".PrintHelperEx.ExtractPDFFormText")

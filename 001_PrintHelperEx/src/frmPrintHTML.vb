@@ -131,13 +131,13 @@ Friend Class frmPrintHTML
 					WriteToLog("PrintHTMLW", "Defaulting to standard print...")
 					Err.Clear()
 					' The fallback prints with Word's defaults. It drops the saved range, copies
-					' and collation, and counts as success even if it fails too.
+					' and collation; if it fails too, nothing counts as printed.
 					oDoc.PrintOut((True))
 				End If
 				
 				i = 22
-				bSuccessful = True
-				WriteToLog("PrintHTMLW", "Successfully printed " & strPath)
+				bSuccessful = (Err.Number = 0)
+				If bSuccessful Then WriteToLog("PrintHTMLW", "Successfully printed " & strPath)
                 ' False discards the inserted break and the page setup changes, so the HTML file
                 ' on disk is never modified.
                 oDoc.Close((False))

@@ -65,6 +65,8 @@ Friend Class frmPrintIMAGE
 ErrorHandler:
         YSUtil_MsgBox("Error " & Err.Number & " occurred.  Reason: " & Err.Description, MsgBoxStyle.OkOnly, _
                 m_section & ".StartPrintingPDFs")
+        If Not m_imagePrintDocument Is Nothing Then m_imagePrintDocument.Dispose()
+        If Not m_workspaceViewer Is Nothing Then m_workspaceViewer.Dispose()
         Return False
 
     End Function
@@ -160,7 +162,7 @@ ErrorHandler:
         On Error GoTo ErrorHandler
         Dim ErrCode As Integer
 
-        Dim docPrinter As Gnostice.Documents.Controls.WinForms.DocumentPrinter
+        Dim docPrinter As Gnostice.Documents.Controls.WinForms.DocumentPrinter = Nothing
         Dim pageSettings As System.Drawing.Printing.PageSettings = Nothing
         Dim printerSettings As System.Drawing.Printing.PrinterSettings = Nothing
         Dim pageStart As Integer
@@ -278,6 +280,7 @@ ErrorHandler:
                         m_section & ".ProPrintImage")
         YSUtil_MsgBox("More Information => FileName: " & imagePathName & "; Printer: " & userPrinter, MsgBoxStyle.OkCancel, _
                         m_section & ".ProPrintImage")
+        If Not docPrinter Is Nothing Then docPrinter.Dispose()
         Exit Function
 
     End Function
