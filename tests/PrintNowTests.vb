@@ -203,6 +203,8 @@ Public Class PrintNowTests
     Public Sub PrintNowFolderButtonsSaveTheirFolders()
         OnUiThread(Sub()
                        Dim page As UC1 = OpenPage()
+                       AnswerPicker(True, "\\Personal Folders\Inbox\Reports")
+                       ClickButton(page.cmdChooseSingleFolder)
                        Dim seen As PickerSeen = AnswerPicker(True, "\\Personal Folders\Inbox\Invoices")
                        ClickButton(page.cmdPrintNowChooseSingleFolder)
                        Assert.False(seen.CheckBoxes)
@@ -224,7 +226,10 @@ Public Class PrintNowTests
                        Assert.Equal(FolderByPath("Inbox", "Reports").EntryID, Saved("PrintNowFolderEntryId" & reportsAt))
                        Assert.Equal(names, ListOf(page.lstPrintNowFolderName))
                        ' The watched folders were not touched.
-                       Assert.Equal("", Saved("FolderCount"))
+                       Assert.Equal("1", Saved("FolderCount"))
+                       seen = AnswerPicker(False, "\\Personal Folders")
+                       ClickButton(page.cmdChooseMultiFolder)
+                       Assert.Equal({"\\Personal Folders\Inbox\Reports"}, seen.Marked)
                        ClosePage(page)
                    End Sub)
     End Sub
@@ -295,14 +300,16 @@ Public Class PrintNowTests
         SetSetting(Section, "PrintAttachmentsWanted", "0")
         SetSetting(Section, "FilterAttachmentsText", "*.doc")
         SetSetting(Section, "PrintWithOutlook", "1")
+        SetSetting(Section, "MarkAsReadWanted", "0")
         SetFilters("*report")
         Assert.Equal("Done.", RunPrintNow(True)(1))
         Assert.Single(PrintOutLines(), Function(l) l.Contains("Lunch " & m_token))
         ' Every attachment but the one in the Exceptions list.
         Assert.Equal({"lu_"}, HandedToPrintHelper(started).Select(Function(f) f.Substring(9, 3)).ToArray)
         Assert.NotNull(WaitForPrintedPdf("lu_" & m_token))
+        ' Left unread, its category saved all the same.
         Assert.Equal("Green Category", Header(lunch, "Categories"))
-        Assert.Equal("False", Header(lunch, "UnRead"))
+        Assert.Equal("True", Header(lunch, "UnRead"))
     End Sub
 
     <Fact>
@@ -310,12 +317,16 @@ Public Class PrintNowTests
         Dim broken As String = AddMail(FolderDir("Inbox", "Reports"), "a-broken", "Broken report", "2026-12-01 09:00", "br_" & m_token & ".pdf")
         File.WriteAllText(Path.Combine(broken, "br_" & m_token & ".pdf"), "this is not a PDF")
         File.WriteAllText(Path.Combine(broken, "mail.txt"), File.ReadAllText(Path.Combine(broken, "mail.txt")).Replace("UnRead: True", "UnRead: False"))
+        Dim unread As String = AddMail(FolderDir("Inbox", "Reports"), "a-unread", "Unread report", "2026-12-01 10:00", "un_" & m_token & ".pdf")
+        File.WriteAllText(Path.Combine(unread, "un_" & m_token & ".pdf"), "this is not a PDF")
         Dim good As String = AddMail(FolderDir("Inbox", "Reports"), "b-good", "Good report", "2026-12-02 09:00", "gd_" & m_token & ".pdf")
         SetPrintNowFolders("Reports")
         SetAttachmentPrinting()
         Assert.Equal("Done.", RunPrintNow(True)(1))
-        Assert.Equal("Red Category", Header(broken, "Categories"))
-        Assert.Equal("True", Header(broken, "UnRead"))
+        For Each failed As String In {broken, unread}
+            Assert.Equal("Red Category", Header(failed, "Categories"))
+            Assert.Equal("True", Header(failed, "UnRead"))
+        Next
         Assert.Contains("PrintHelperEx failed to print", LogText())
         ' The next item is printed all the same.
         Assert.NotNull(WaitForPrintedPdf("gd_" & m_token))
@@ -336,6 +347,8 @@ Public Class PrintNowTests
         Dim labels As String() = RunPrintNow(True, cancel:=True)
         Assert.Equal({"Cancel 1 " & m_token}, PrintOutLines().Where(Function(l) l.Contains(m_token)).Select(Function(l) l.Split(ControlChars.Tab)(3)).ToArray)
         Assert.Equal("Done.", labels(1))
+        ' No success category is set, so the printed mail gets none.
+        Assert.Equal("", Header(Path.Combine(FolderDir("Inbox", "Reports"), "m1"), "Categories"))
         Assert.Equal("True", Header(Path.Combine(FolderDir("Inbox", "Reports"), "m2"), "UnRead"))
     End Sub
 

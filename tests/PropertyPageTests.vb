@@ -128,7 +128,7 @@ Public Class PropertyPageTests
         Given("FilterSenderText", "Bob*", "PauseForSeconds", "7", "PageNumberPosition", "Top",
               "PrintStatusSuccess", "Unsuccessfully", "PrintFailureCategory", "Green Category", "FolderCount", "1",
               "FolderName0", "Inbox", "FolderEntryId0", "stale", "FolderStoreId0", "stale",
-              "FolderFullPath0", "\\Personal Folders\Inbox")
+              "FolderFullPath0", "\\Personal Folders\Inbox", "TempPath", "/tmp/saved/")
         Show()
 
         Assert.Equal({"&AutoPrint  Email", "&Print Settings", "Print &Now", "&Exceptions"},
@@ -137,6 +137,7 @@ Public Class PropertyPageTests
         Assert.Empty(unlabelled.Select(Function(c) c.Name))
         Assert.Equal("Bob*", m_page.txtSender.Text)
         Assert.Equal("7", m_page.txtPauseForSeconds.Text)
+        Assert.Equal("/tmp/saved/", m_page.txtSaveFolder.Text)
         Assert.Equal("Top", m_page.cboPageNumberPosition.Text)
         Assert.Equal("Green Category", m_page.cboDefaultCategory.Text)
         Assert.Contains("(none)", m_page.cboDefaultCategory.Items.Cast(Of String))

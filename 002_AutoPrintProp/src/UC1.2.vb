@@ -139,14 +139,14 @@ Err:	'if user exits without selecting a folder
         Dim eMapi As New CExtendedMAPIProperties
 
         helpText = CYSUtil.YSUtil_GetHelpForControl(m_langStrings, CStr(72))
-        gotFolder = eMapi.PickOutlookFolders(outlookApp, False, m_synchronizeFolderList, helpText, "")
+        gotFolder = eMapi.PickOutlookFolders(outlookApp, False, m_printNowFolderList, helpText, "")
         eMapi = Nothing 'cleanup
 
         If gotFolder Then
             Me.lstPrintNowFolderName.ClearItems()
-            SaveSetting(CYSUtil.YSUtil_GetAppTitle(), m_section, "PrintNowFolderCount", m_synchronizeFolderList.Count.ToString)
+            SaveSetting(CYSUtil.YSUtil_GetAppTitle(), m_section, "PrintNowFolderCount", m_printNowFolderList.Count.ToString)
             Dim nextFolder As KeyValuePair(Of String, CFolder)
-            For Each nextFolder In m_synchronizeFolderList
+            For Each nextFolder In m_printNowFolderList
                 'store full component ID, so we know where to get it next time
                 folderName = nextFolder.Value.Name
                 SaveSetting(CYSUtil.YSUtil_GetAppTitle(), m_section, "PrintNowFolderName" & i, folderName)
@@ -157,7 +157,6 @@ Err:	'if user exits without selecting a folder
                 Me.lstPrintNowFolderName.AddItem(folderName)
                 i += 1
             Next
-            m_printNowFolderList = m_synchronizeFolderList
             SetDirty()
 
         End If

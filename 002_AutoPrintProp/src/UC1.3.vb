@@ -99,16 +99,19 @@ Partial Public Class UC1
                                 System.Windows.Forms.Application.DoEvents()
                             End If
                             ' Three outcomes: printed, failed, or succeeded but skipped by the
-                            ' filters, which leaves the item untouched.
+                            ' filters, which leaves the item untouched, as a storage item is left.
                             If l_itemsPrintedSuccess And l_itemsPrinted Then
                                 l_categoryValue = GetSetting(CYSUtil.YSUtil_GetAppTitle(), m_section, "PrintSuccessCategory", "(none)")
                                 WriteToLog("PrintNow", "MarkEmailCategoryValue: " & l_categoryValue)
                                 ' Categories is one delimited string, so Contains is a substring
                                 ' test and the assignment below replaces any existing categories.
-                                If l_item.Categories.Contains(l_categoryValue) Then
-                                    WriteToLog("PrintNow", "Category found : " & l_categoryValue)
-                                Else
-                                    l_item.Categories = l_categoryValue
+                                ' "(none)" means no success category is configured.
+                                If l_categoryValue <> "(none)" Then
+                                    If l_item.Categories.Contains(l_categoryValue) Then
+                                        WriteToLog("PrintNow", "Category found : " & l_categoryValue)
+                                    Else
+                                        l_item.Categories = l_categoryValue
+                                    End If
                                 End If
 
                                 WriteToLog("PrintNow", "Checking 'mark email as read'")
@@ -119,9 +122,9 @@ Partial Public Class UC1
                                 If l_markAsReadWanted Then
                                     WriteToLog("PrintNow", "Setting email to 'Read'")
                                     l_item.UnRead = False
-                                    l_item.Save()
                                 End If
-                            ElseIf Not l_itemsPrintedSuccess Then
+                                l_item.Save()
+                            ElseIf Not l_itemsPrintedSuccess And l_filterResult <> "StorageItem" Then
                                 l_categoryValue = GetSetting(CYSUtil.YSUtil_GetAppTitle(), m_section, "PrintFailureCategory", "(none)")
                                 ' "(none)" means no failure category is configured.
                                 If l_categoryValue <> "(none)" Then
@@ -133,12 +136,12 @@ Partial Public Class UC1
                                 End If
                                 WriteToLog("PrintNow", "MarkEmailCategoryValue: " & l_categoryValue)
                                 ' Failed mail is set back to unread so it stays visible, and it is
-                                ' saved only when the flag actually changes.
+                                ' saved with its category.
                                 If l_item.unread = False Then
                                     WriteToLog("PrintNow", "Failed to print so setting email to 'Unread'")
                                     l_item.UnRead = True
-                                    l_item.Save()
                                 End If
+                                l_item.Save()
                             ElseIf l_itemsPrintedSuccess And Not l_itemsPrinted Then
                                 WriteToLog("YSItemEvent", "Email did not pass filters")
                             End If

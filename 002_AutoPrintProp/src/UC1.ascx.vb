@@ -206,6 +206,7 @@ Partial Public Class UC1
             optFilterAllEmails.Checked = True
         End If
         theLineNumber = 21
+        cboPrintEmailStatus.ClearItems()
         cboPrintEmailStatus.AddItem("Successfully")
         cboPrintEmailStatus.AddItem("Unsuccessfully")
 
@@ -287,9 +288,8 @@ Partial Public Class UC1
 
         theLineNumber = 48
 
-        ' The saved TempPath is never read back. The current temp folder overwrites it on every
-        ' load.
-        theTempPath = CYSUtil.YSUtil_GetTempFolderPath()
+        ' The saved TempPath is shown; the current temp folder when none is saved.
+        theTempPath = GetSetting(CYSUtil.YSUtil_GetAppTitle(), m_section, "TempPath", CYSUtil.YSUtil_GetTempFolderPath())
         SaveSetting(CYSUtil.YSUtil_GetAppTitle(), m_section, "TempPath", theTempPath)
 
         theLineNumber = 52

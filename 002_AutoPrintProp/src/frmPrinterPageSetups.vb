@@ -35,14 +35,14 @@ Public Class frmPrinterPageSetups
             'Page settings file does not exist
             'Create page settings file with some default settings
             m_pageSettings = New System.Drawing.Printing.PageSettings
-            m_pageSettings.PrinterSettings.DefaultPageSettings.Margins.Top = 50
-            m_pageSettings.PrinterSettings.DefaultPageSettings.Margins.Left = 50
-            m_pageSettings.PrinterSettings.DefaultPageSettings.Margins.Right = 50
-            m_pageSettings.PrinterSettings.DefaultPageSettings.Margins.Bottom = 50
-            ' Margins were set on the printer's DefaultPageSettings, so that object replaces the
-            ' new one to keep them. Margins are in hundredths of an inch, so 50 is half an inch on
+            ' Each read of the printer's DefaultPageSettings gives a new copy, so the margins are
+            ' set on the copy kept. Margins are in hundredths of an inch, so 50 is half an inch on
             ' each side.
             m_pageSettings = m_pageSettings.PrinterSettings.DefaultPageSettings
+            m_pageSettings.Margins.Top = 50
+            m_pageSettings.Margins.Left = 50
+            m_pageSettings.Margins.Right = 50
+            m_pageSettings.Margins.Bottom = 50
         Else
             ' Read, then strip non-ASCII characters and "&" and read again. If both reads fail,
             ' defaults are used and the damaged file is overwritten only when the user clicks OK.
@@ -52,11 +52,11 @@ Public Class frmPrinterPageSetups
                 m_pageSettings = ReadMyPageSettings(pageSettingsFile)
                 If m_pageSettings Is Nothing Then
                     m_pageSettings = New System.Drawing.Printing.PageSettings
-                    m_pageSettings.PrinterSettings.DefaultPageSettings.Margins.Top = 50
-                    m_pageSettings.PrinterSettings.DefaultPageSettings.Margins.Left = 50
-                    m_pageSettings.PrinterSettings.DefaultPageSettings.Margins.Right = 50
-                    m_pageSettings.PrinterSettings.DefaultPageSettings.Margins.Bottom = 50
                     m_pageSettings = m_pageSettings.PrinterSettings.DefaultPageSettings
+                    m_pageSettings.Margins.Top = 50
+                    m_pageSettings.Margins.Left = 50
+                    m_pageSettings.Margins.Right = 50
+                    m_pageSettings.Margins.Bottom = 50
                 End If
             End If
         End If
@@ -202,12 +202,12 @@ Error_Renamed:
             'Page settings file does not exist
             'Create page settings file with some default settings
             m_pageSettings = New System.Drawing.Printing.PageSettings
-            ' Same 50 margin defaults as the attachments page setup, stored in the email file.
-            m_pageSettings.PrinterSettings.DefaultPageSettings.Margins.Top = 50
-            m_pageSettings.PrinterSettings.DefaultPageSettings.Margins.Left = 50
-            m_pageSettings.PrinterSettings.DefaultPageSettings.Margins.Right = 50
-            m_pageSettings.PrinterSettings.DefaultPageSettings.Margins.Bottom = 50
             m_pageSettings = m_pageSettings.PrinterSettings.DefaultPageSettings
+            ' Same 50 margin defaults as the attachments page setup, stored in the email file.
+            m_pageSettings.Margins.Top = 50
+            m_pageSettings.Margins.Left = 50
+            m_pageSettings.Margins.Right = 50
+            m_pageSettings.Margins.Bottom = 50
         Else
             m_pageSettings = ReadMyPageSettings(pageSettingsFile)
 
@@ -216,11 +216,11 @@ Error_Renamed:
                 m_pageSettings = ReadMyPageSettings(pageSettingsFile)
                 If m_pageSettings Is Nothing Then
                     m_pageSettings = New System.Drawing.Printing.PageSettings
-                    m_pageSettings.PrinterSettings.DefaultPageSettings.Margins.Top = 50
-                    m_pageSettings.PrinterSettings.DefaultPageSettings.Margins.Left = 50
-                    m_pageSettings.PrinterSettings.DefaultPageSettings.Margins.Right = 50
-                    m_pageSettings.PrinterSettings.DefaultPageSettings.Margins.Bottom = 50
                     m_pageSettings = m_pageSettings.PrinterSettings.DefaultPageSettings
+                    m_pageSettings.Margins.Top = 50
+                    m_pageSettings.Margins.Left = 50
+                    m_pageSettings.Margins.Right = 50
+                    m_pageSettings.Margins.Bottom = 50
                 End If
             End If
         End If
@@ -284,22 +284,22 @@ Error_Renamed:
                 oSettings = ReadMyPageSettings(pageSettingsFile)
                 If oSettings Is Nothing Then
                     oSettings = New System.Drawing.Printing.PageSettings
-                    oSettings.PrinterSettings.DefaultPageSettings.Margins.Top = 50
-                    oSettings.PrinterSettings.DefaultPageSettings.Margins.Left = 50
-                    oSettings.PrinterSettings.DefaultPageSettings.Margins.Right = 50
-                    oSettings.PrinterSettings.DefaultPageSettings.Margins.Bottom = 50
                     ' Same default fallback as page setup, so email printer setup also starts from
                     ' half-inch margins.
                     oSettings = oSettings.PrinterSettings.DefaultPageSettings
+                    oSettings.Margins.Top = 50
+                    oSettings.Margins.Left = 50
+                    oSettings.Margins.Right = 50
+                    oSettings.Margins.Bottom = 50
                 End If
             End If
         Else
             oSettings = New System.Drawing.Printing.PageSettings
-            oSettings.PrinterSettings.DefaultPageSettings.Margins.Top = 50
-            oSettings.PrinterSettings.DefaultPageSettings.Margins.Left = 50
-            oSettings.PrinterSettings.DefaultPageSettings.Margins.Right = 50
-            oSettings.PrinterSettings.DefaultPageSettings.Margins.Bottom = 50
             oSettings = oSettings.PrinterSettings.DefaultPageSettings
+            oSettings.Margins.Top = 50
+            oSettings.Margins.Left = 50
+            oSettings.Margins.Right = 50
+            oSettings.Margins.Bottom = 50
         End If
 
         lineNumber = 6
@@ -393,8 +393,10 @@ Error_Renamed:
         YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, MsgBoxResult.Ok, "AutoPrint.ReadMyPageSettings")
         Err.Clear()
 
-        oSR.Close()
-        oSR.Dispose()
+        If oSR IsNot Nothing Then
+            oSR.Close()
+            oSR.Dispose()
+        End If
         oSR = Nothing
     End Function
 
