@@ -392,7 +392,6 @@ ExitProc:
             Dim gaussTwain As Atalasoft.Imaging.ImageProcessing.Filters.BlurGaussianCommand
             Dim page As AtalaImage
             Dim myWorkspace As Workspace = Nothing
-            Dim myExtension As String
             Dim numOfImages As Integer
             Dim myTextFilename As String
             Dim isError As Boolean
@@ -486,7 +485,6 @@ ExitProc:
                     myWorkspace.Dispose()
                     myWorkspace = Nothing
                     lineNumber = 74
-                    myExtension = Path.GetExtension(outputFilename)
                     myTextFilename = Path.ChangeExtension(myTempFullPath, ".txt")
 
                     Dim myFilename As String = Path.GetFileName(myTempFullPath)
