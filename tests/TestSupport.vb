@@ -32,7 +32,7 @@ Public Module TestSupport
         Return folder
     End Function
 
-    ''' <summary>A request with the elements Global_Renamed.Main reads.</summary>
+    ''' <summary>A request with the elements PrintHelper.Main reads.</summary>
     Public Function WriteRequest(ByVal folder As String, ByVal fileToPrint As String, ByVal printStyle As String,
                                  Optional ByVal section As String = "AutoPrint", Optional ByVal dpi As String = "200",
                                  Optional ByVal password As String = "", Optional ByVal extraXml As String = "",

@@ -39,7 +39,7 @@ Friend Class frmPrintHTML
 	End Function
 	
 	Private Function PrintHTMLWithWord(ByVal strPath As String) As Boolean
-		On Error GoTo Err_Renamed
+		On Error GoTo ErrorHandler
 		' i marks the last step reached. The error handler reports it as the "line".
 		Dim i As Integer = 2
 		
@@ -52,7 +52,7 @@ Friend Class frmPrintHTML
 		Dim bSuccessful As Boolean = False
 		Dim bCollate As Boolean
 		Dim nCopies As Short
-		Dim m_Duplex As System.Drawing.Printing.Duplex
+		Dim duplex As System.Drawing.Printing.Duplex
 		Dim nPageFrom As Integer
 		Dim lPageTo As Integer
 		Dim PrintRange As Word.WdPrintOutRange
@@ -100,7 +100,7 @@ Friend Class frmPrintHTML
 				' 5 give "2-5", even when the range is not SomePages.
 				strPageRange = CStr(nPageFrom) & "-" & CStr(lPageTo)
 				
-				m_Duplex = psettings.Duplex
+				duplex = psettings.Duplex
 				
 				If psettings.PrintRange = Drawing.Printing.PrintRange.SomePages Then
 					PrintRange = Word.WdPrintOutRange.wdPrintRangeOfPages
@@ -112,7 +112,7 @@ Friend Class frmPrintHTML
 					PrintRange = Word.WdPrintOutRange.wdPrintSelection
 				End If
 				
-				' From here the Err_Renamed handler is off, so a failure in PrintOut is checked
+				' From here ErrorHandler is off, so a failure in PrintOut is checked
 				' through Err.Number. Errors in Close or Quit pass silently, and the function
 				' still returns True.
 				On Error Resume Next
@@ -154,7 +154,7 @@ Friend Class frmPrintHTML
 		objWD = Nothing
 		PrintHTMLWithWord = bSuccessful
 		Exit Function
-Err_Renamed: 
+ErrorHandler: 
 		msg = "Error occurred at line & " & CStr(i) & ".  Reason: " & Err.Description
 		Call YSUtil_MsgBox(msg, MsgBoxStyle.OkCancel, m_section & ".PrintHTMLW")
 		PrintHTMLWithWord = bSuccessful
@@ -165,7 +165,7 @@ Err_Renamed:
 		' **********************************************************************************
 		'    Not working properly.  Argh!
 		' **********************************************************************************
-		On Error GoTo Err_Renamed
+		On Error GoTo ErrorHandler
 		Dim i As Integer
 		Dim bSuccessful As Boolean = False
 		
@@ -189,7 +189,7 @@ Err_Renamed:
 		
 		PrintHTMLWithIE = True
 		Exit Function
-Err_Renamed: 
+ErrorHandler: 
 		Dim msg As String
 		msg = "Error occurred at line & " & CStr(i) & ".  Reason: " & Err.Description
 		Call YSUtil_MsgBox(msg, MsgBoxStyle.OkCancel, m_section & ".PrintHTMLN")
@@ -197,14 +197,14 @@ Err_Renamed:
 	End Function
 	
 	Private Sub m_ie_DocumentCompleted(ByVal sender As Object, ByVal e As System.Windows.Forms.WebBrowserDocumentCompletedEventArgs) Handles m_ie.DocumentCompleted
-		On Error GoTo Err_Renamed
+		On Error GoTo ErrorHandler
         WriteToLog("DocumentComplete", "URL: " & e.Url.ToString)
 		m_ie.Print()
 		WriteToLog("DocumentComplete", "Successfully printed HTML attachment")
 		m_keepGoing = False
 		
 		Exit Sub
-Err_Renamed: 
+ErrorHandler: 
 		Dim msg As String = "Error occurred at line " & CStr(Erl()) & ".  Reason: " & Err.Description
 		Call YSUtil_MsgBox(msg, MsgBoxStyle.OkOnly, m_section & ".DocumentComplete")
 	End Sub

@@ -14,8 +14,8 @@ Friend Class frmPrintIMAGE
         On Error GoTo ErrorHandler
         Dim ErrCode As Integer = 2
 
-        Dim printThisOne As Boolean
-        Dim printSuccess As Boolean
+        Dim fitToResize As Boolean
+        Dim centerPage As Boolean
         Dim currentProfileName As String
 
         StartPrintingImages = False
@@ -27,10 +27,9 @@ Friend Class frmPrintIMAGE
 
         currentProfileName = GetSetting("ElnetoSoftware", "ElnetoSoftware", "CurrentProfile", "ElnetoSoftware - Outlook")
 
-        ' printThisOne holds the FitToResize choice and printSuccess holds CenterPage; both
-        ' default to True when unset.
-        printThisOne = CBool(GetSetting(currentProfileName, m_section, "FitToResize", CStr(True)))
-        printSuccess = CBool(GetSetting(currentProfileName, m_section, "CenterPage", CStr(True)))
+        ' Both default to True when unset.
+        fitToResize = CBool(GetSetting(currentProfileName, m_section, "FitToResize", CStr(True)))
+        centerPage = CBool(GetSetting(currentProfileName, m_section, "CenterPage", CStr(True)))
 
         ErrCode = 6
         m_workspaceViewer = New WorkspaceViewer
@@ -41,9 +40,9 @@ Friend Class frmPrintIMAGE
         Dim print As New Printing.StandardPrintController
 
         m_imagePrintDocument.PrintController = print
-        m_imagePrintDocument.Center = printSuccess
+        m_imagePrintDocument.Center = centerPage
         ' Fit scales each image to the page; None prints it at its own size.
-        If printThisOne = True Then
+        If fitToResize = True Then
             m_imagePrintDocument.ScaleMode = PrintScaleMode.Fit
         Else
             m_imagePrintDocument.ScaleMode = PrintScaleMode.None
@@ -71,7 +70,7 @@ ErrorHandler:
 
     End Function
 
-    Private Sub Form_Initialize_Renamed()
+    Private Sub Form_Initialize()
         ' The form is only a host for printing, so it is kept hidden whenever it loads, activates
         ' or is shown.
         Me.Visible = False

@@ -125,7 +125,7 @@ PROC_ERR:
 		Me.Close()
 	End Function
 
-	Private Sub Form_Initialize_Renamed()
+	Private Sub Form_Initialize()
 		' The helper works as a hidden window. Visible is cleared again in Load, Activated and
 		' Shown so that showing the form does not reveal it.
 		Me.Visible = False

@@ -8,7 +8,7 @@ Imports Atalasoft.Imaging.Codec
 Imports Atalasoft.Ocr
 Imports ElnetoShared
 
-Module Global_Renamed
+Module PrintHelper
     Public Const m_licensePDFOne As String = "YOUR-PDFONE-LICENSE-KEY"
     Public Const m_licenseDocumentStudio As String = "YOUR-DOCUMENTSTUDIO-LICENSE-KEY"
     Public m_printStyle As String
@@ -52,12 +52,9 @@ Module Global_Renamed
             If iWnd Then
                 ShowWindow(iWnd, SW_HIDE)
             Else
-                strTitle = Nothing
-                strClass = "Adobe Acrobat Professional"
-                ' The variable names are swapped here, but FindWindow takes the class first, so
-                ' passing strTitle (Nothing) there still searches by the window title "Adobe
-                ' Acrobat Professional", the same way as the first lookup.
-                iWnd = FindWindow(strTitle, strClass)
+                strClass = Nothing
+                strTitle = "Adobe Acrobat Professional"
+                iWnd = FindWindow(strClass, strTitle)
                 If iWnd Then
                     ShowWindow(iWnd, SW_HIDE)
                 End If
@@ -379,22 +376,22 @@ ExitProc:
             Dim lineNumber As Integer = 4
 
             Dim keyword As String
-            Dim lineCount As Integer
-            Dim sc As String()
+            Dim position As Integer
+            Dim keywords As String()
             Dim idx As Integer
             Dim outputFilename As String
-            Dim resampleTwain As Atalasoft.Imaging.ImageProcessing.ResampleColormappedToRgbCommand
+            Dim resampleCommand As Atalasoft.Imaging.ImageProcessing.ResampleColormappedToRgbCommand
             Dim allText As String
             Dim t As System.IO.StreamReader
             Dim kwFileName As String
             Dim fsKeyword As System.IO.StreamWriter
-            Dim sharpenTwain As Atalasoft.Imaging.ImageProcessing.Filters.UnsharpMaskCommand
-            Dim gaussTwain As Atalasoft.Imaging.ImageProcessing.Filters.BlurGaussianCommand
+            Dim sharpenCommand As Atalasoft.Imaging.ImageProcessing.Filters.UnsharpMaskCommand
+            Dim blurCommand As Atalasoft.Imaging.ImageProcessing.Filters.BlurGaussianCommand
             Dim page As AtalaImage
             Dim myWorkspace As Workspace = Nothing
             Dim numOfImages As Integer
             Dim myTextFilename As String
-            Dim isError As Boolean
+            Dim smoothingWanted As Boolean
             Dim tempExtractTextFile As String = ""
             outputFilename = myTempFullPath
             If myTempFullPath.EndsWith(".PDF") Or myTempFullPath.EndsWith(".pdf") Then
@@ -438,7 +435,7 @@ ExitProc:
                         myWorkspace.Image = page
                         lineNumber = 24
                         ' flag to check if we need to smooth out the image
-                        isError = False
+                        smoothingWanted = False
 
                         page.Resolution = New Dpi(300, 300, ResolutionUnit.DotsPerInch)
                         ' Pages narrower than 1000 pixels are enlarged three times, for example
@@ -447,28 +444,28 @@ ExitProc:
                         ' they are.
                         If page.Width < 1000 Then
                             ' resize the image using resampling
-                            resampleTwain = New Atalasoft.Imaging.ImageProcessing.ResampleColormappedToRgbCommand(myWorkspace.Image.Size.Width * 3, Atalasoft.Imaging.ImageProcessing.ResampleMethod.BiLinear)
-                            resampleTwain.ApplyToAnyPixelFormat = True ' ensure command applies to all pixel formats
-                            myWorkspace.ApplyCommand(resampleTwain)
+                            resampleCommand = New Atalasoft.Imaging.ImageProcessing.ResampleColormappedToRgbCommand(myWorkspace.Image.Size.Width * 3, Atalasoft.Imaging.ImageProcessing.ResampleMethod.BiLinear)
+                            resampleCommand.ApplyToAnyPixelFormat = True ' ensure command applies to all pixel formats
+                            myWorkspace.ApplyCommand(resampleCommand)
                             ' set flag so that the image is smoothed and sharpened below
-                            isError = True
+                            smoothingWanted = True
                         ElseIf page.Width > 2000 Then
-                            resampleTwain = New Atalasoft.Imaging.ImageProcessing.ResampleColormappedToRgbCommand(myWorkspace.Image.Size.Width / 2, Atalasoft.Imaging.ImageProcessing.ResampleMethod.BiLinear)
-                            resampleTwain.ApplyToAnyPixelFormat = True ' ensure command applies to all pixel formats
-                            myWorkspace.ApplyCommand(resampleTwain)
+                            resampleCommand = New Atalasoft.Imaging.ImageProcessing.ResampleColormappedToRgbCommand(myWorkspace.Image.Size.Width / 2, Atalasoft.Imaging.ImageProcessing.ResampleMethod.BiLinear)
+                            resampleCommand.ApplyToAnyPixelFormat = True ' ensure command applies to all pixel formats
+                            myWorkspace.ApplyCommand(resampleCommand)
                         End If
 
                         ' now use our gauss and sharpen filters to smooth out the image's rough
                         ' edges to give it better clarity and also apply sharpen
                         ' to make the image crisp and clear for OCR 
-                        If isError Then
+                        If smoothingWanted Then
                             lineNumber = 66
-                            gaussTwain = New Atalasoft.Imaging.ImageProcessing.Filters.BlurGaussianCommand(1.9)
-                            myWorkspace.ApplyCommand(gaussTwain)
+                            blurCommand = New Atalasoft.Imaging.ImageProcessing.Filters.BlurGaussianCommand(1.9)
+                            myWorkspace.ApplyCommand(blurCommand)
                             If Err.Number = 0 Then
                                 lineNumber = 68
-                                sharpenTwain = New Atalasoft.Imaging.ImageProcessing.Filters.UnsharpMaskCommand(0, 6.0, 2.5)
-                                myWorkspace.ApplyCommand(sharpenTwain)
+                                sharpenCommand = New Atalasoft.Imaging.ImageProcessing.Filters.UnsharpMaskCommand(0, 6.0, 2.5)
+                                myWorkspace.ApplyCommand(sharpenCommand)
                             End If
                         End If
                         page = Nothing
@@ -502,17 +499,17 @@ ExitProc:
                     t = Nothing
                     Dim sep As String() = {"::"}
                     lineNumber = 82
-                    sc = keywordList.Split(sep, StringSplitOptions.RemoveEmptyEntries)
-                    For idx = sc.GetLowerBound(0) To sc.GetUpperBound(0)
+                    keywords = keywordList.Split(sep, StringSplitOptions.RemoveEmptyEntries)
+                    For idx = keywords.GetLowerBound(0) To keywords.GetUpperBound(0)
                         lineNumber = 84
-                        keyword = Trim(sc(idx))
+                        keyword = Trim(keywords(idx))
                         lineNumber = 86
                         ' InStr ignores case here and returns 0 when there is no match, so any
                         ' non-zero position counts as a hit. An entry made only of spaces, as in
                         ' "a::  ::b", trims to an empty string, and InStr treats that as a match
                         ' at position 1 in any text.
-                        lineCount = InStr(allText, keyword, CompareMethod.Text)
-                        If lineCount Then
+                        position = InStr(allText, keyword, CompareMethod.Text)
+                        If position Then
                             lineNumber = 88
                             ' The marker file sits in the user temp folder and is named after
                             ' itemEntryId. Its first line is the file name and its second line is
@@ -578,7 +575,7 @@ ExitProc:
         Dim keyword As String
         Dim filename As String
         Dim idx As Integer
-        Dim sc As String()
+        Dim keywords As String()
         Dim keywordTextFileName As String
         Dim keywordFileStream As System.IO.StreamWriter
         Dim lineNumber As Integer = 2
@@ -600,10 +597,10 @@ ExitProc:
         ' Keywords are separated by "::". Empty entries are dropped and each keyword is trimmed
         ' before matching. The matching and marker-file rules are the same as in the OCR path of
         ' ConvertToText.
-        sc = keywordList.Split(sep, StringSplitOptions.RemoveEmptyEntries)
-        For idx = sc.GetLowerBound(0) To sc.GetUpperBound(0)
+        keywords = keywordList.Split(sep, StringSplitOptions.RemoveEmptyEntries)
+        For idx = keywords.GetLowerBound(0) To keywords.GetUpperBound(0)
             lineNumber = 18
-            keyword = Trim(sc(idx))
+            keyword = Trim(keywords(idx))
             lineNumber = 20
             position = InStr(myOutputText, keyword, CompareMethod.Text)
             If position Then
