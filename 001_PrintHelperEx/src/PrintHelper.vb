@@ -84,7 +84,6 @@ Module PrintHelper
         ' while it is loaded.
         xmlDoc.XmlResolver = Nothing
         xmlDoc.Load(filename)
-        Dim xmlNode As XmlNode
         Dim xmlNL As XmlNodeList
         lineNumber = 8
         ' GetElementsByTagName returns an empty list rather than Nothing, so these checks always
@@ -123,7 +122,6 @@ Module PrintHelper
         lineNumber = 18
         xmlNL = xmlDoc.GetElementsByTagName("FileToPrint")
         If Not xmlNL Is Nothing Then
-            xmlNode = xmlNL.Item(0)
             m_fileName = xmlNL.Item(0).InnerText
             ' A value wrapped as CDATA[...] has its first six characters and its last character
             ' removed. For example, "CDATA[x.pdf]" has length 12, and Mid(s, 7, 5) gives "x.pdf".
@@ -153,7 +151,6 @@ Module PrintHelper
             lineNumber = 28
             xmlNL = xmlDoc.GetElementsByTagName("KeywordList")
             If Not xmlNL Is Nothing Then
-                xmlNode = xmlNL.Item(0)
                 myKeywordList = xmlNL.Item(0).InnerText & ""
                 If Left$(myKeywordList, 5) Like "CDATA" Then
                     myKeywordList = Mid$(myKeywordList, 7, Len(myKeywordList) - 7)
@@ -252,8 +249,7 @@ ExitProc:
         Dim chooseDevFile As String = YSUtil_GetAppDataFolder() & PrinterXML
         If My.Computer.FileSystem.FileExists(chooseDevFile) Then
             srIn = New StreamReader(chooseDevFile)
-            Dim objTemp As Object = mySerializer.Deserialize(srIn)
-            tempPageSettings = TryCast(objTemp, PageSettings)
+            tempPageSettings = TryCast(mySerializer.Deserialize(srIn), PageSettings)
             srIn.Close()
         End If
         ' A missing settings file returns a new default PageSettings. A file that deserializes to
@@ -652,7 +648,7 @@ ExitProc:
             ' A load failure is logged and not rethrown. Errors after this point, including
             ' reading the fields, fall to the outer Catch.
             Try
-                myPDFDocument.Load(CType(myInputStream, System.IO.Stream))
+                myPDFDocument.Load(myInputStream)
                 WriteToLog("ExtractPDFFormText", "Document loaded: " & myTempFullPath)
             Catch ex As Exception
                 Dim errMsg As String = "Error occurred.  Reason: " & ex.Message

@@ -37,9 +37,7 @@ Friend Class frmPrintIMAGE
 
         m_imagePrintDocument = New ImagePrintDocument(m_workspaceViewer.Images)
         ' The standard controller prints without showing a progress dialog.
-        Dim print As New Printing.StandardPrintController
-
-        m_imagePrintDocument.PrintController = print
+        m_imagePrintDocument.PrintController = New Printing.StandardPrintController
         m_imagePrintDocument.Center = centerPage
         ' Fit scales each image to the page; None prints it at its own size.
         If fitToResize = True Then

@@ -176,8 +176,7 @@ PROC_ERR:
 
         ' StandardPrintController prints without the progress dialog that a PrintDocument shows by
         ' default, which keeps this helper silent.
-        Dim thePrintController As New System.Drawing.Printing.StandardPrintController
-        m_imagePrintDocument.PrintController = thePrintController
+        m_imagePrintDocument.PrintController = New System.Drawing.Printing.StandardPrintController
 
         m_imagePrintDocument.Center = True
         m_imagePrintDocument.DocumentName = m_section & ": " & System.IO.Path.GetFileName(strPath)
@@ -238,8 +237,7 @@ PROC_ERR:
         If (m_password <> "") Then
             'decrypt password
             Dim myCEncryption As New ElnetoRegistration.CEncryption()
-            Dim myDecryptedPassword As String = myCEncryption.Decrypt(m_password)
-            thePDFdecoder.Password = myDecryptedPassword
+            thePDFdecoder.Password = myCEncryption.Decrypt(m_password)
             myCEncryption = Nothing
         End If
 
@@ -248,8 +246,7 @@ PROC_ERR:
         iLineNumb = 6
         m_imagePrintDocument = New ImagePrintDocument(m_workspaceViewer.Images)
 
-        Dim thePrintController As New System.Drawing.Printing.StandardPrintController
-        m_imagePrintDocument.PrintController = thePrintController
+        m_imagePrintDocument.PrintController = New System.Drawing.Printing.StandardPrintController
 
         ' The stored string is converted with CBool, so a value that is not a Boolean raises an
         ' error and ends in PROC_ERR.
@@ -278,7 +275,7 @@ PROC_ERR:
                 m_imagePrintDocument.PrinterSettings.FromPage = iPDFPageFrom
                 m_imagePrintDocument.PrinterSettings.ToPage = iPDFPageTo
                 m_imagePrintDocument.PrinterSettings.PrintRange = Printing.PrintRange.SomePages
-                WriteToLog("ProPrintPDF", "Limiting page range to " & CType(iPDFPageFrom, String) & " - " & CType(iPDFPageTo, String))
+                WriteToLog("ProPrintPDF", "Limiting page range to " & iPDFPageFrom & " - " & iPDFPageTo)
             Else
                 m_imagePrintDocument.PrinterSettings.PrintRange = Printing.PrintRange.AllPages
             End If
@@ -379,8 +376,7 @@ PROC_ERR:
 		If m_password <> "" Then
 			'decrypt password before trying to use it
 			Dim myCEncryption As New ElnetoRegistration.CEncryption()
-			Dim myDecryptedPassword As String = myCEncryption.Decrypt(m_password)
-			m_pdfPrinter.LoadDocument(pdfPathName, myDecryptedPassword)
+			m_pdfPrinter.LoadDocument(pdfPathName, myCEncryption.Decrypt(m_password))
 			myCEncryption = Nothing
 		Else
 			m_pdfPrinter.LoadDocument(pdfPathName)
@@ -435,10 +431,10 @@ PROC_ERR:
 			' Unlike the Atalasoft path, the range is applied whatever PDFPageTypes holds; the odd
 			' or even choice is set through PageSubRange above. From 2 and To 5 give "2-5".
 			If iPDFPageFrom <> 0 And iPDFPageTo <> 0 Then
-				m_pdfPrinter.SelectedPages = CType(iPDFPageFrom, String) & "-" & CType(iPDFPageTo, String)
+				m_pdfPrinter.SelectedPages = iPDFPageFrom & "-" & iPDFPageTo
 				WriteToLog("ProPrintPDF", "Limiting page range to " & m_pdfPrinter.SelectedPages)
 			End If
-			WriteToLog("ProPrintPDF", "Copies: " & CType(m_pdfPrinter.PrintOptions.Copies, String))
+			WriteToLog("ProPrintPDF", "Copies: " & m_pdfPrinter.PrintOptions.Copies)
 			WriteToLog("ProPrintPDF", "Submitted print job")
 			m_pdfPrinter.Print(m_section & ": " & m_pdfPrinter.InputFileName)
             ' The document is closed once Print returns, and the printer is disposed below, so
@@ -472,10 +468,9 @@ PROC_ERR:
 		myPDFDocument.Load(pdfPathName)
 		WriteToLog("GnosticeInitializePrintingPDFs", "PDF Load: " & pdfPathName)
 		iLineNumb = 8
-		Dim myFormFieldsCount As Integer = FetchFormFieldsCount(myPDFDocument)
 		' Documents with form fields are flattened and reloaded from memory so the field values
 		' print as page content. The file on disk is left unchanged.
-		If myFormFieldsCount > 0 Then
+		If FetchFormFieldsCount(myPDFDocument) > 0 Then
 			iLineNumb = 10
             myPDFDocument.FlattenFormFields("-")
 
@@ -523,7 +518,7 @@ PROC_ERR:
 		If Not myFormFields Is Nothing Then
 			FetchFormFieldsCount = myFormFields.Count
 		End If
-		WriteToLog("GnosticeInitializePrintingPDFs", "myFormFields.Count: " & CType(myFormFields.Count, String))
+		WriteToLog("GnosticeInitializePrintingPDFs", "myFormFields.Count: " & myFormFields.Count)
 		Err.Clear()
 	End Function
 
@@ -543,9 +538,7 @@ PROC_ERR:
             ' reading them from the section settings as the AutoPrintPro path does.
             m_pdfPrinter.OffsetHardMargins = True
 			iLineNumb = 8
-			Dim myPageScaleType As Gnostice.PDFOne.PDFPrinter.PrintScaleType = FetchPageScaleType()
-
-            m_pdfPrinter.PageScaleType = myPageScaleType
+            m_pdfPrinter.PageScaleType = FetchPageScaleType()
             m_pdfPrinter.PageSubRange = PDFPrinter.PrintSubRange.AllPages
             m_pdfPrinter.ReversePageOrder = False
             m_pdfPrinter.ShowPrintStatus = False
@@ -873,10 +866,10 @@ PROC_ERR:
 		With anImage.Size
 			If (.Width > .Height) Then
 				e.PageSettings.Landscape = True
-				WriteToLog("AtalasoftPrintPDF", "Printing page " & CType(m_currentPage, String) & " in Landscape mode")
+				WriteToLog("AtalasoftPrintPDF", "Printing page " & m_currentPage & " in Landscape mode")
 			Else
 				e.PageSettings.Landscape = False
-				WriteToLog("AtalasoftPrintPDF", "Printing page " & CType(m_currentPage, String) & " in Portrait mode")
+				WriteToLog("AtalasoftPrintPDF", "Printing page " & m_currentPage & " in Portrait mode")
 			End If
 		End With
 
