@@ -356,14 +356,9 @@ Err:	'if user exits without selecting a folder
         SetDirty()
     End Sub
 
-    ''' <summary>
-    ''' This runs on Load, not on Show.
-    ''' </summary>
-    Private Sub UserControl_Show() Handles MyBase.Load
+    Private Sub UC1_Load() Handles MyBase.Load
         m_initializing = True
-        Dim temp As String
         YSUtil_SetTheme(Me)
-        temp = Me.chkPrintAttachmentsWanted.Text
         ' Help text, local strings and the folder pickers read m_langStrings, so it must be loaded
         ' first.
         YSUtil_LoadLanguageStrings(m_langStrings, m_section)

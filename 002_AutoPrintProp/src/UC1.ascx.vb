@@ -12,7 +12,7 @@ Partial Public Class UC1
 
         Dim theAnswer As MsgBoxResult
         Dim j As Integer
-        Dim theStatus As Integer
+        Dim theFolderCount As Integer
         Dim s As String
         Dim AutoPrintIncoming As Boolean
 
@@ -35,10 +35,10 @@ Partial Public Class UC1
             If chkPrintEmailWanted.CheckState = CheckState.Checked Or chkPrintAttachmentsWanted.CheckState = CheckState.Checked Then
 
                 'Check that the user selected at least one mail folder for the automated email process
-                theStatus = GetSetting(CYSUtil.YSUtil_GetAppTitle(), m_section, "FolderCount", "0")
+                theFolderCount = GetSetting(CYSUtil.YSUtil_GetAppTitle(), m_section, "FolderCount", "0")
                 ' This reads the stored FolderCount, not the list on screen, so folders added but
                 ' never saved still count as none.
-                If theStatus = 0 Then
+                If theFolderCount = 0 Then
                     s = CYSUtil.YSUtil_GetHelpForControl(m_langStrings, 178)
                     theAnswer = MsgBox(s, vbYesNo, m_friendlyName)
                     ' Yes ends Apply before anything below is saved, and m_isDirty stays True. No
@@ -176,7 +176,7 @@ Partial Public Class UC1
         Dim FullPath As String
         Dim a_folder As CFolder
         Dim theTempPath As String
-        Dim FitToResize As Boolean
+        Dim theBoxChecked As Boolean
         ' This is a progress marker, not a source line number. Each value must stay distinct so
         ' the message in EH points to one step.
         Dim theLineNumber As Integer = 10
@@ -263,16 +263,15 @@ Partial Public Class UC1
 
 
         theLineNumber = 40
-        FitToResize = GetSetting(CYSUtil.YSUtil_GetAppTitle(), m_section, "FitToResize", CStr(True))
-        If FitToResize = True Then
+        theBoxChecked = GetSetting(CYSUtil.YSUtil_GetAppTitle(), m_section, "FitToResize", CStr(True))
+        If theBoxChecked = True Then
             chkFitToResize.CheckState = CheckState.Checked
         Else
             chkFitToResize.CheckState = CheckState.Unchecked
         End If
         theLineNumber = 42
-        ' The FitToResize variable is reused here for the CenterPage value.
-        FitToResize = GetSetting(CYSUtil.YSUtil_GetAppTitle(), m_section, "CenterPage", CStr(True))
-        If FitToResize = True Then
+        theBoxChecked = GetSetting(CYSUtil.YSUtil_GetAppTitle(), m_section, "CenterPage", CStr(True))
+        If theBoxChecked = True Then
             chkCenterPage.CheckState = CheckState.Checked
         Else
             chkCenterPage.CheckState = CheckState.Unchecked

@@ -19,17 +19,17 @@ Friend Class frmPrintMethod
     End Sub
 	
 	Private Sub cmdOk_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdOK.Click
-        Dim S As String
+        Dim printStyle As String
 
         If optBuiltIn.Checked = True Then
-            S = "BuiltIn"
+            printStyle = "BuiltIn"
         ElseIf optAdobe.Checked = True Then
-            S = "Basic"
+            printStyle = "Basic"
         Else
-            S = "BuiltIn"
+            printStyle = "BuiltIn"
         End If
         ' "BuiltIn" and "Basic" must match the strings Load compares against.
-        SaveSetting(CYSUtil.YSUtil_GetAppTitle(), m_section, "PrintStyle", S)
+        SaveSetting(CYSUtil.YSUtil_GetAppTitle(), m_section, "PrintStyle", printStyle)
 
         If optResizeNone.Checked = True Then
             ' ReduceToFit codes: 0 none, 1 reduce, 2 scale; Load reads the same mapping.
@@ -50,8 +50,8 @@ Friend Class frmPrintMethod
     End Sub
 	
 	Private Sub frmPrintMethod_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
-        Dim varParamValue As String
-        Dim result As Integer
+        Dim printStyle As String
+        Dim reduceToFit As Integer
         Dim dpi As String
 
         CYSUtil.YSUtil_SetTheme(Me)
@@ -63,12 +63,12 @@ Friend Class frmPrintMethod
         optResizeReduce.Text = CYSUtil.YSUtil_GetHelpForControl(m_langStrings, CStr(198))
         optResizeScale.Text = CYSUtil.YSUtil_GetHelpForControl(m_langStrings, CStr(199))
 
-        varParamValue = GetSetting(CYSUtil.YSUtil_GetAppTitle(), m_section, "PrintStyle", "BuiltIn")
+        printStyle = GetSetting(CYSUtil.YSUtil_GetAppTitle(), m_section, "PrintStyle", "BuiltIn")
         ' Any stored value other than "BuiltIn", including an unknown one, selects the Basic
         ' option.
-        If varParamValue = "Basic" Then
+        If printStyle = "Basic" Then
             optAdobe.Checked = True
-        ElseIf varParamValue = "BuiltIn" Then
+        ElseIf printStyle = "BuiltIn" Then
             optBuiltIn.Checked = True
         Else
             optAdobe.Checked = True
@@ -76,12 +76,12 @@ Friend Class frmPrintMethod
 
         ' A non-numeric value throws here. A number outside 0–2 leaves no resize option checked,
         ' and OK then writes no ReduceToFit, keeping the stored value.
-        result = CInt(GetSetting(CYSUtil.YSUtil_GetAppTitle(), m_section, "ReduceToFit", CStr(1)))
-        If result = 0 Then
+        reduceToFit = CInt(GetSetting(CYSUtil.YSUtil_GetAppTitle(), m_section, "ReduceToFit", CStr(1)))
+        If reduceToFit = 0 Then
             optResizeNone.Checked = True
-        ElseIf result = 1 Then
+        ElseIf reduceToFit = 1 Then
             optResizeReduce.Checked = True
-        ElseIf result = 2 Then
+        ElseIf reduceToFit = 2 Then
             optResizeScale.Checked = True
         End If
 

@@ -23,40 +23,40 @@ Public Class frmPrinterPageSetups
 #Region "Page and Printer Setup"
 
     Private Sub cmdPageSetup_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdPageSetup.Click
-        On Error GoTo Error_Renamed
+        On Error GoTo ErrorHandler
         ' A step marker (2, 4, 6, 8) shown in the error message, not a source line number.
         Dim lineNumber As Integer = 2
 
-        Dim m_pageSettings As System.Drawing.Printing.PageSettings = Nothing
-        Dim m_Writer As System.IO.StreamWriter
+        Dim oPageSettings As System.Drawing.Printing.PageSettings = Nothing
+        Dim oWriter As System.IO.StreamWriter
         Dim pageSettingsFile As String = YSUtil_GetAppDataFolder(False) & "PageSettings.xml"
 
         If My.Computer.FileSystem.FileExists(pageSettingsFile) = False Then
             'Page settings file does not exist
             'Create page settings file with some default settings
-            m_pageSettings = New System.Drawing.Printing.PageSettings
+            oPageSettings = New System.Drawing.Printing.PageSettings
             ' Each read of the printer's DefaultPageSettings gives a new copy, so the margins are
             ' set on the copy kept. Margins are in hundredths of an inch, so 50 is half an inch on
             ' each side.
-            m_pageSettings = m_pageSettings.PrinterSettings.DefaultPageSettings
-            m_pageSettings.Margins.Top = 50
-            m_pageSettings.Margins.Left = 50
-            m_pageSettings.Margins.Right = 50
-            m_pageSettings.Margins.Bottom = 50
+            oPageSettings = oPageSettings.PrinterSettings.DefaultPageSettings
+            oPageSettings.Margins.Top = 50
+            oPageSettings.Margins.Left = 50
+            oPageSettings.Margins.Right = 50
+            oPageSettings.Margins.Bottom = 50
         Else
             ' Read, then strip non-ASCII characters and "&" and read again. If both reads fail,
             ' defaults are used and the damaged file is overwritten only when the user clicks OK.
-            m_pageSettings = ReadMyPageSettings(pageSettingsFile)
-            If m_pageSettings Is Nothing Then
+            oPageSettings = ReadMyPageSettings(pageSettingsFile)
+            If oPageSettings Is Nothing Then
                 StripUnicodeCharacters(pageSettingsFile)
-                m_pageSettings = ReadMyPageSettings(pageSettingsFile)
-                If m_pageSettings Is Nothing Then
-                    m_pageSettings = New System.Drawing.Printing.PageSettings
-                    m_pageSettings = m_pageSettings.PrinterSettings.DefaultPageSettings
-                    m_pageSettings.Margins.Top = 50
-                    m_pageSettings.Margins.Left = 50
-                    m_pageSettings.Margins.Right = 50
-                    m_pageSettings.Margins.Bottom = 50
+                oPageSettings = ReadMyPageSettings(pageSettingsFile)
+                If oPageSettings Is Nothing Then
+                    oPageSettings = New System.Drawing.Printing.PageSettings
+                    oPageSettings = oPageSettings.PrinterSettings.DefaultPageSettings
+                    oPageSettings.Margins.Top = 50
+                    oPageSettings.Margins.Left = 50
+                    oPageSettings.Margins.Right = 50
+                    oPageSettings.Margins.Bottom = 50
                 End If
             End If
         End If
@@ -64,24 +64,24 @@ Public Class frmPrinterPageSetups
         lineNumber = 4
         ' A deserialized PageSettings may come back without printer settings. A new set is then
         ' built from the saved collate and copies values, with defaults of False and 1.
-        Dim m_printerSettings As System.Drawing.Printing.PrinterSettings = m_pageSettings.PrinterSettings
-        If m_printerSettings Is Nothing Then
-            m_printerSettings = New System.Drawing.Printing.PrinterSettings
-            m_printerSettings.Collate = CBool(GetSetting(YSUtil_GetAppTitle(), m_section, "Collate", False))
-            m_printerSettings.Copies = CInt(GetSetting(YSUtil_GetAppTitle(), m_section, "NumberOfCopies", 1))
-            m_pageSettings.PrinterSettings = m_printerSettings
+        Dim oPrinterSettings As System.Drawing.Printing.PrinterSettings = oPageSettings.PrinterSettings
+        If oPrinterSettings Is Nothing Then
+            oPrinterSettings = New System.Drawing.Printing.PrinterSettings
+            oPrinterSettings.Collate = CBool(GetSetting(YSUtil_GetAppTitle(), m_section, "Collate", False))
+            oPrinterSettings.Copies = CInt(GetSetting(YSUtil_GetAppTitle(), m_section, "NumberOfCopies", 1))
+            oPageSettings.PrinterSettings = oPrinterSettings
         End If
 
         ' Before and after margins are logged so the log shows what the dialog changed.
-        WriteToLog("cmdPageSetup", "Page margins (before): " & m_pageSettings.Margins.ToString())
+        WriteToLog("cmdPageSetup", "Page margins (before): " & oPageSettings.Margins.ToString())
 
         lineNumber = 6
         Dim oPageSetupDialog As New PageSetupDialog
 
-        ' The dialog edits these objects directly, so after OK the same m_pageSettings holds the
+        ' The dialog edits these objects directly, so after OK the same oPageSettings holds the
         ' user's choices and is serialized as is.
-        oPageSetupDialog.PageSettings = m_pageSettings
-        oPageSetupDialog.PrinterSettings = m_printerSettings
+        oPageSetupDialog.PageSettings = oPageSettings
+        oPageSetupDialog.PrinterSettings = oPrinterSettings
         oPageSetupDialog.EnableMetric = True
         oPageSetupDialog.AllowMargins = True
         oPageSetupDialog.AllowOrientation = True
@@ -95,62 +95,62 @@ Public Class frmPrinterPageSetups
         'If user clicks OK then save settings
         If oDialogResult = DialogResult.OK Then
             ' Every save stores this same fixed print file name.
-            m_printerSettings.PrintFileName = "abc.txt"
+            oPrinterSettings.PrintFileName = "abc.txt"
 
             ' Overwrites the whole file rather than appending.
-            m_Writer = New System.IO.StreamWriter(pageSettingsFile)
+            oWriter = New System.IO.StreamWriter(pageSettingsFile)
             'Serialize and save page settings
             Dim mySerializer As XmlSerializer
-            mySerializer = New XmlSerializer(m_pageSettings.GetType)
+            mySerializer = New XmlSerializer(oPageSettings.GetType)
             ' Mono reads Duplex 0 (no Duplex member) for a CUPS queue, which XmlSerializer refuses.
-            If m_pageSettings.PrinterSettings.Duplex = 0 Then m_pageSettings.PrinterSettings.Duplex = Duplex.Default
-            mySerializer.Serialize(m_Writer, m_pageSettings)
-            m_Writer.Close()
+            If oPageSettings.PrinterSettings.Duplex = 0 Then oPageSettings.PrinterSettings.Duplex = Duplex.Default
+            mySerializer.Serialize(oWriter, oPageSettings)
+            oWriter.Close()
 
-            WriteToLog("cmdPageSetup", "Page margins (after): " & m_pageSettings.Margins.ToString())
+            WriteToLog("cmdPageSetup", "Page margins (after): " & oPageSettings.Margins.ToString())
         End If
 
         ' Keeps the success path out of the error handler.
         Exit Sub
-Error_Renamed:
+ErrorHandler:
         YSUtil_MsgBox("Error occurred at line " & lineNumber & ".  Reason: " & Err.Description, MsgBoxResult.Ok, "AutoPrint.cmdPageSetup")
     End Sub
 
     Private Sub cmdPrinterSetup_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdPrinterSetup.Click
-        On Error GoTo Error_Renamed
+        On Error GoTo ErrorHandler
 
-        Dim m_pageSettings As System.Drawing.Printing.PageSettings = Nothing
+        Dim oPageSettings As System.Drawing.Printing.PageSettings = Nothing
 
         Dim pageSettingsFile As String = YSUtil_GetAppDataFolder(False) & "PageSettings.xml"
         If My.Computer.FileSystem.FileExists(pageSettingsFile) = True Then
-            m_pageSettings = ReadMyPageSettings(pageSettingsFile)
-            If m_pageSettings Is Nothing Then
+            oPageSettings = ReadMyPageSettings(pageSettingsFile)
+            If oPageSettings Is Nothing Then
                 StripUnicodeCharacters(pageSettingsFile)
-                m_pageSettings = ReadMyPageSettings(pageSettingsFile)
-                If m_pageSettings Is Nothing Then
+                oPageSettings = ReadMyPageSettings(pageSettingsFile)
+                If oPageSettings Is Nothing Then
                     ' Unlike the page setup fallback, this one keeps the printer's own default
                     ' margins.
-                    m_pageSettings = New System.Drawing.Printing.PageSettings
-                    m_pageSettings = m_pageSettings.PrinterSettings.DefaultPageSettings
+                    oPageSettings = New System.Drawing.Printing.PageSettings
+                    oPageSettings = oPageSettings.PrinterSettings.DefaultPageSettings
                 End If
             End If
         Else
-            m_pageSettings = New System.Drawing.Printing.PageSettings
-            m_pageSettings = m_pageSettings.PrinterSettings.DefaultPageSettings
+            oPageSettings = New System.Drawing.Printing.PageSettings
+            oPageSettings = oPageSettings.PrinterSettings.DefaultPageSettings
         End If
 
-        Dim m_printerSettings As System.Drawing.Printing.PrinterSettings
-        m_printerSettings = m_pageSettings.PrinterSettings
-        If m_printerSettings Is Nothing Then
-            m_printerSettings = New System.Drawing.Printing.PrinterSettings
-            m_printerSettings.Collate = CBool(GetSetting(YSUtil_GetAppTitle(), m_section, "Collate", False))
-            m_printerSettings.Copies = CInt(GetSetting(YSUtil_GetAppTitle(), m_section, "NumberOfCopies", 1))
-            m_printerSettings.PrintFileName = "abc.txt"
-            m_pageSettings.PrinterSettings = m_printerSettings
+        Dim oPrinterSettings As System.Drawing.Printing.PrinterSettings
+        oPrinterSettings = oPageSettings.PrinterSettings
+        If oPrinterSettings Is Nothing Then
+            oPrinterSettings = New System.Drawing.Printing.PrinterSettings
+            oPrinterSettings.Collate = CBool(GetSetting(YSUtil_GetAppTitle(), m_section, "Collate", False))
+            oPrinterSettings.Copies = CInt(GetSetting(YSUtil_GetAppTitle(), m_section, "NumberOfCopies", 1))
+            oPrinterSettings.PrintFileName = "abc.txt"
+            oPageSettings.PrinterSettings = oPrinterSettings
         End If
 
         Dim oPrintDialog As New PrintDialog
-        oPrintDialog.PrinterSettings = m_printerSettings
+        oPrintDialog.PrinterSettings = oPrinterSettings
         oPrintDialog.AllowCurrentPage = False
         oPrintDialog.AllowPrintToFile = True
         oPrintDialog.AllowSelection = False
@@ -162,22 +162,22 @@ Error_Renamed:
         If oDialogResult = DialogResult.OK Then
             ' ToPage = Nothing compares against 0. A range of From 1 with no end page is saved as
             ' page 1 to page 1.
-            If m_pageSettings.PrinterSettings.FromPage = 1 And m_pageSettings.PrinterSettings.ToPage = Nothing Then
-                m_pageSettings.PrinterSettings.ToPage = 1
+            If oPageSettings.PrinterSettings.FromPage = 1 And oPageSettings.PrinterSettings.ToPage = Nothing Then
+                oPageSettings.PrinterSettings.ToPage = 1
             End If
 
             Dim oWriter As New System.IO.StreamWriter(pageSettingsFile)
             'Serialize and save page settings
             Dim oSerializer As XmlSerializer
-            m_printerSettings.PrintFileName = "abc.txt"
-            oSerializer = New XmlSerializer(m_pageSettings.GetType)
-            If m_pageSettings.PrinterSettings.Duplex = 0 Then m_pageSettings.PrinterSettings.Duplex = Duplex.Default
-            oSerializer.Serialize(oWriter, m_pageSettings)
+            oPrinterSettings.PrintFileName = "abc.txt"
+            oSerializer = New XmlSerializer(oPageSettings.GetType)
+            If oPageSettings.PrinterSettings.Duplex = 0 Then oPageSettings.PrinterSettings.Duplex = Duplex.Default
+            oSerializer.Serialize(oWriter, oPageSettings)
             oWriter.Close()
         End If
 
         Exit Sub
-Error_Renamed:
+ErrorHandler:
         Dim errMsg As String = Err.Description
         YSUtil_MsgBox("Error occurred.  Reason: " & errMsg, MsgBoxResult.Ok, "AutoPrint.cmdPrinterSetup")
         ' XmlSerializer messages for malformed files start with this text. The extra hint is shown
@@ -191,86 +191,86 @@ Error_Renamed:
 #Region "Email Page and Printer Setup"
 
     Private Sub cmdEmailPageSetup_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdEmailPageSetup.Click
-        On Error GoTo Error_Renamed
+        On Error GoTo ErrorHandler
         Dim lineNumber As Integer = 2
 
-        Dim m_pageSettings As System.Drawing.Printing.PageSettings = Nothing
-        Dim m_Writer As System.IO.StreamWriter
+        Dim oPageSettings As System.Drawing.Printing.PageSettings = Nothing
+        Dim oWriter As System.IO.StreamWriter
         Dim pageSettingsFile As String = YSUtil_GetAppDataFolder(False) & "EmailPageSettings.xml"
 
         If My.Computer.FileSystem.FileExists(pageSettingsFile) = False Then
             'Page settings file does not exist
             'Create page settings file with some default settings
-            m_pageSettings = New System.Drawing.Printing.PageSettings
-            m_pageSettings = m_pageSettings.PrinterSettings.DefaultPageSettings
+            oPageSettings = New System.Drawing.Printing.PageSettings
+            oPageSettings = oPageSettings.PrinterSettings.DefaultPageSettings
             ' Same 50 margin defaults as the attachments page setup, stored in the email file.
-            m_pageSettings.Margins.Top = 50
-            m_pageSettings.Margins.Left = 50
-            m_pageSettings.Margins.Right = 50
-            m_pageSettings.Margins.Bottom = 50
+            oPageSettings.Margins.Top = 50
+            oPageSettings.Margins.Left = 50
+            oPageSettings.Margins.Right = 50
+            oPageSettings.Margins.Bottom = 50
         Else
-            m_pageSettings = ReadMyPageSettings(pageSettingsFile)
+            oPageSettings = ReadMyPageSettings(pageSettingsFile)
 
-            If m_pageSettings Is Nothing Then
+            If oPageSettings Is Nothing Then
                 StripUnicodeCharacters(pageSettingsFile)
-                m_pageSettings = ReadMyPageSettings(pageSettingsFile)
-                If m_pageSettings Is Nothing Then
-                    m_pageSettings = New System.Drawing.Printing.PageSettings
-                    m_pageSettings = m_pageSettings.PrinterSettings.DefaultPageSettings
-                    m_pageSettings.Margins.Top = 50
-                    m_pageSettings.Margins.Left = 50
-                    m_pageSettings.Margins.Right = 50
-                    m_pageSettings.Margins.Bottom = 50
+                oPageSettings = ReadMyPageSettings(pageSettingsFile)
+                If oPageSettings Is Nothing Then
+                    oPageSettings = New System.Drawing.Printing.PageSettings
+                    oPageSettings = oPageSettings.PrinterSettings.DefaultPageSettings
+                    oPageSettings.Margins.Top = 50
+                    oPageSettings.Margins.Left = 50
+                    oPageSettings.Margins.Right = 50
+                    oPageSettings.Margins.Bottom = 50
                 End If
             End If
         End If
 
         lineNumber = 4
-        Dim m_printerSettings As System.Drawing.Printing.PrinterSettings = m_pageSettings.PrinterSettings
-        If m_printerSettings Is Nothing Then
-            m_printerSettings = New System.Drawing.Printing.PrinterSettings
-            m_printerSettings.Collate = CBool(GetSetting(YSUtil_GetAppTitle(), m_section, "Collate", False))
-            m_printerSettings.Copies = CInt(GetSetting(YSUtil_GetAppTitle(), m_section, "NumberOfCopies", 1))
-            m_pageSettings.PrinterSettings = m_printerSettings
+        Dim oPrinterSettings As System.Drawing.Printing.PrinterSettings = oPageSettings.PrinterSettings
+        If oPrinterSettings Is Nothing Then
+            oPrinterSettings = New System.Drawing.Printing.PrinterSettings
+            oPrinterSettings.Collate = CBool(GetSetting(YSUtil_GetAppTitle(), m_section, "Collate", False))
+            oPrinterSettings.Copies = CInt(GetSetting(YSUtil_GetAppTitle(), m_section, "NumberOfCopies", 1))
+            oPageSettings.PrinterSettings = oPrinterSettings
         End If
 
-        WriteToLog("cmdEmailPageSetup", "Page margins (before): " & m_pageSettings.Margins.ToString())
+        WriteToLog("cmdEmailPageSetup", "Page margins (before): " & oPageSettings.Margins.ToString())
         lineNumber = 6
-        Dim m_pageSetupDialog As New PageSetupDialog
-        m_pageSetupDialog.PageSettings = m_pageSettings
-        m_pageSetupDialog.PrinterSettings = m_printerSettings
-        m_pageSetupDialog.EnableMetric = True
-        m_pageSetupDialog.AllowMargins = True
-        m_pageSetupDialog.AllowOrientation = True
-        m_pageSetupDialog.AllowPaper = True
-        m_pageSetupDialog.AllowPrinter = True
-        m_pageSetupDialog.ShowNetwork = True
+        Dim oPageSetupDialog As New PageSetupDialog
+        oPageSetupDialog.PageSettings = oPageSettings
+        oPageSetupDialog.PrinterSettings = oPrinterSettings
+        oPageSetupDialog.EnableMetric = True
+        oPageSetupDialog.AllowMargins = True
+        oPageSetupDialog.AllowOrientation = True
+        oPageSetupDialog.AllowPaper = True
+        oPageSetupDialog.AllowPrinter = True
+        oPageSetupDialog.ShowNetwork = True
 
-        Dim oDialogResult As DialogResult = m_pageSetupDialog.ShowDialog
+        Dim oDialogResult As DialogResult = oPageSetupDialog.ShowDialog
         lineNumber = 8
         'If user clicks OK then save settings
         If oDialogResult = DialogResult.OK Then
-            m_printerSettings.PrintFileName = "abc.txt"
+            oPrinterSettings.PrintFileName = "abc.txt"
 
             ' Emails use EmailPageSettings.xml. Attachments use PageSettings.xml.
-            m_Writer = New System.IO.StreamWriter(pageSettingsFile)
+            oWriter = New System.IO.StreamWriter(pageSettingsFile)
             'Serialize and save page settings
             Dim mySerializer As XmlSerializer
-            mySerializer = New XmlSerializer(m_pageSettings.GetType)
-            If m_pageSettings.PrinterSettings.Duplex = 0 Then m_pageSettings.PrinterSettings.Duplex = Duplex.Default
-            mySerializer.Serialize(m_Writer, m_pageSettings)
-            m_Writer.Close()
+            mySerializer = New XmlSerializer(oPageSettings.GetType)
+            If oPageSettings.PrinterSettings.Duplex = 0 Then oPageSettings.PrinterSettings.Duplex = Duplex.Default
+            mySerializer.Serialize(oWriter, oPageSettings)
+            oWriter.Close()
 
-            WriteToLog("cmdEmailPageSetup", "Page margins (after): " & m_pageSettings.Margins.ToString())
+            WriteToLog("cmdEmailPageSetup", "Page margins (after): " & oPageSettings.Margins.ToString())
         End If
 
         Exit Sub
-Error_Renamed:
+ErrorHandler:
         YSUtil_MsgBox("Error occurred at line " & lineNumber & ".  Reason: " & Err.Description, MsgBoxResult.Ok, "AutoPrint.cmdEmailPageSetup")
     End Sub
 
     Private Sub cmdEmailPrinterSetup_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdEmailPrinterSetup.Click
-        On Error GoTo Error_Renamed
+        On Error GoTo ErrorHandler
         Dim lineNumber As Integer = 2
 
         Dim oEncoding As System.Text.Encoding = Nothing
@@ -303,18 +303,18 @@ Error_Renamed:
         End If
 
         lineNumber = 6
-        Dim m_printerSettings As System.Drawing.Printing.PrinterSettings = oSettings.PrinterSettings
-        If m_printerSettings Is Nothing Then
-            m_printerSettings = New System.Drawing.Printing.PrinterSettings
-            m_printerSettings.Collate = CBool(GetSetting(YSUtil_GetAppTitle(), m_section, "Collate", False))
-            m_printerSettings.Copies = CInt(GetSetting(YSUtil_GetAppTitle(), m_section, "NumberOfCopies", 1))
-            m_printerSettings.PrintFileName = "abc.txt"
-            oSettings.PrinterSettings = m_printerSettings
+        Dim oPrinterSettings As System.Drawing.Printing.PrinterSettings = oSettings.PrinterSettings
+        If oPrinterSettings Is Nothing Then
+            oPrinterSettings = New System.Drawing.Printing.PrinterSettings
+            oPrinterSettings.Collate = CBool(GetSetting(YSUtil_GetAppTitle(), m_section, "Collate", False))
+            oPrinterSettings.Copies = CInt(GetSetting(YSUtil_GetAppTitle(), m_section, "NumberOfCopies", 1))
+            oPrinterSettings.PrintFileName = "abc.txt"
+            oSettings.PrinterSettings = oPrinterSettings
         End If
 
         lineNumber = 8
         Dim oPrintDialog As New PrintDialog
-        oPrintDialog.PrinterSettings = m_printerSettings
+        oPrintDialog.PrinterSettings = oPrinterSettings
         oPrintDialog.AllowCurrentPage = False
         oPrintDialog.AllowPrintToFile = True
         oPrintDialog.AllowSelection = False
@@ -340,7 +340,7 @@ Error_Renamed:
 
             'Serialize and save page settings
             Dim oSerializer As XmlSerializer
-            m_printerSettings.PrintFileName = "abc.txt"
+            oPrinterSettings.PrintFileName = "abc.txt"
             oSerializer = New XmlSerializer(oSettings.GetType)
             If oSettings.PrinterSettings.Duplex = 0 Then oSettings.PrinterSettings.Duplex = Duplex.Default
             oSerializer.Serialize(oSW, oSettings)
@@ -353,7 +353,7 @@ Error_Renamed:
         End If
 
         Exit Sub
-Error_Renamed:
+ErrorHandler:
         Dim myErrMsg As String = Err.Description
         YSUtil_MsgBox("Error occurred at line " & lineNumber & ".  Reason: " & myErrMsg, MsgBoxResult.Ok, "AutoPrint.cmdEmailPrinterSetup")
         ' Clears the error once it has been reported.
@@ -369,7 +369,7 @@ Error_Renamed:
     ''' box, so one bad file can show two messages: the first read and the retry after stripping.
     ''' </summary>
     Private Function ReadMyPageSettings(ByVal myPageSettingsFile As String) As System.Drawing.Printing.PageSettings
-        On Error GoTo Error_Renamed
+        On Error GoTo ErrorHandler
 
         Dim oSettings As New System.Drawing.Printing.PageSettings
 
@@ -389,7 +389,7 @@ Error_Renamed:
         ' Return ends the function before the error label runs.
         Return oSettings
 
-Error_Renamed:
+ErrorHandler:
         YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, MsgBoxResult.Ok, "AutoPrint.ReadMyPageSettings")
         Err.Clear()
 
@@ -405,7 +405,7 @@ Error_Renamed:
     ''' and False after an error, which has already been reported in a message box.
     ''' </summary>
     Private Function StripUnicodeCharacters(ByVal myPageSettingsFile As String) As Boolean
-        On Error GoTo Error_Renamed
+        On Error GoTo ErrorHandler
 
         Dim lineNumber As Integer = 4
 
@@ -430,7 +430,7 @@ Error_Renamed:
 
         Return True
 
-Error_Renamed:
+ErrorHandler:
         YSUtil_MsgBox("Error occurred at line " & lineNumber & ".  Reason: " & Err.Description, MsgBoxResult.Ok, "AutoPrint.StripUnicodeCharacters")
     End Function
 
@@ -440,13 +440,13 @@ Error_Renamed:
     ''' becomes "Cafx x Co", and an entity such as "&amp;amp;" becomes "xamp;".
     ''' </summary>
     Private Function RemoveUnicode(ByVal myInputString As String) As String
-        On Error GoTo Error_Renamed
+        On Error GoTo ErrorHandler
 
         Dim r As Regex = New Regex("[^\x09-\x7E]")
         Dim s As String = r.Replace(myInputString, "x")
 
         Return s.Replace("&", "x")
-Error_Renamed:
+ErrorHandler:
         YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, MsgBoxResult.Ok, "AutoPrint.RemoveUnicode")
     End Function
 
