@@ -40,8 +40,8 @@ Friend Class frmPrintHTML
 	
 	Private Function PrintHTMLWithWord(ByVal strPath As String) As Boolean
 		On Error GoTo ErrorHandler
-		' i marks the last step reached. The error handler reports it as the "line".
-		Dim i As Integer = 2
+		' The last step reached, which the error handler reports as the "line".
+		Dim lineNumber As Integer = 2
 		
         Dim msg As String
         Dim osettings As System.Drawing.Printing.PageSettings
@@ -60,23 +60,23 @@ Friend Class frmPrintHTML
 		WriteToLog("PrintHTMLW", "Preparing to print " & strPath)
 		
 		
-		i = 4
+		lineNumber = 4
 		osettings = FetchPageSettings("PageSettings.xml")
 		psettings = FetchPrinterSettings("PageSettings.xml")
 		
-		i = 6
+		lineNumber = 6
 		objWD = New Word.ApplicationClass
 		If Not objWD Is Nothing Then
-			i = 8
+			lineNumber = 8
 			' This suppresses Word dialogs, which would otherwise block the hidden process.
 			objWD.DisplayAlerts = Word.WdAlertLevel.wdAlertsNone
 			objWD.ActivePrinter = psettings.PrinterName
-			i = 10
+			lineNumber = 10
 			' The arguments are ConfirmConversions False, ReadOnly True, AddToRecentFiles False
 			' and Visible True.
 			oDoc = objWD.Documents.Open(strPath, (False), (True), (False), , , , , , , , (True))
 			If Not oDoc Is Nothing Then
-				i = 12
+				lineNumber = 12
 				oDoc.ActiveWindow.Selection.HomeKey(Word.WdStoryType.wdTextFrameStory, Word.WdMovementType.wdMove)
                 oDoc.ActiveWindow.Selection.InsertBreak()
 				wsettings = oDoc.PageSetup
@@ -91,7 +91,7 @@ Friend Class frmPrintHTML
 					wsettings.Orientation = Microsoft.Office.Interop.Word.WdOrientation.wdOrientPortrait
 				End If
 				
-				i = 14
+				lineNumber = 14
 				bCollate = psettings.Collate
 				nCopies = psettings.Copies
 				nPageFrom = psettings.FromPage
@@ -118,12 +118,12 @@ Friend Class frmPrintHTML
 				On Error Resume Next
 				Err.Clear()
 				
-				i = 20
+				lineNumber = 20
 				' The arguments are Background True, Range, Copies, Pages and Collate, in Word's
 				' positional order.
 				oDoc.PrintOut(True, , PrintRange, , , , , nCopies, strPageRange, , , bCollate)
 				
-				i = 22
+				lineNumber = 22
 				If Err.Number Then
 					WriteToLog("PrintHTMLW", "Warning: Failed to print.  Reason: " & Err.Description)
 					msg = "Range: " & PrintRange.ToString & vbNewLine & "Copies: " & nCopies.ToString & vbNewLine & "Pages: " & strPageRange.ToString & vbNewLine & "Collate: " & bCollate.ToString & vbNewLine
@@ -135,7 +135,7 @@ Friend Class frmPrintHTML
 					oDoc.PrintOut((True))
 				End If
 				
-				i = 22
+				lineNumber = 22
 				bSuccessful = (Err.Number = 0)
 				If bSuccessful Then WriteToLog("PrintHTMLW", "Successfully printed " & strPath)
                 ' False discards the inserted break and the page setup changes, so the HTML file
@@ -155,7 +155,7 @@ Friend Class frmPrintHTML
 		PrintHTMLWithWord = bSuccessful
 		Exit Function
 ErrorHandler: 
-		msg = "Error occurred at line & " & CStr(i) & ".  Reason: " & Err.Description
+		msg = "Error occurred at line & " & CStr(lineNumber) & ".  Reason: " & Err.Description
 		Call YSUtil_MsgBox(msg, MsgBoxStyle.OkCancel, m_section & ".PrintHTMLW")
 		PrintHTMLWithWord = bSuccessful
 		
@@ -166,24 +166,24 @@ ErrorHandler:
 		'    Not working properly.  Argh!
 		' **********************************************************************************
 		On Error GoTo ErrorHandler
-		Dim i As Integer
+		Dim lineNumber As Integer
 		Dim bSuccessful As Boolean = False
 		
 		
 		' This must be set before Navigate, because DocumentCompleted may clear it during the
 		' wait.
 		m_keepGoing = True
-		i = 2
+		lineNumber = 2
         
 		' One browser is reused across calls so its DocumentCompleted handler stays wired.
 		If m_ie Is Nothing Then
 			m_ie = New System.Windows.Forms.WebBrowser
 		End If
 		
-		i = 4
+		lineNumber = 4
 		m_ie.Navigate(New System.Uri(strPath))
 		
-		i = 6
+		lineNumber = 6
 		Call WaitForHTMLReadyStateComplete()
 		
 		
@@ -191,7 +191,7 @@ ErrorHandler:
 		Exit Function
 ErrorHandler: 
 		Dim msg As String
-		msg = "Error occurred at line & " & CStr(i) & ".  Reason: " & Err.Description
+		msg = "Error occurred at line & " & CStr(lineNumber) & ".  Reason: " & Err.Description
 		Call YSUtil_MsgBox(msg, MsgBoxStyle.OkCancel, m_section & ".PrintHTMLN")
 		PrintHTMLWithIE = bSuccessful
 	End Function
