@@ -249,26 +249,25 @@ Err:	'if user exits without selecting a folder
 
     Private Sub optFilterAllEmails_CheckedChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles optFilterAllEmails.CheckedChanged
         ' eventSender is late-bound under Option Strict Off, so Checked is looked up at run time.
-        ' CheckState 0 is Unchecked and 1 is Checked.
         If eventSender.Checked Then
-            Me.chkFilterSubject.CheckState = 0
-            Me.chkFilterSender.CheckState = 0
-            Me.chkFilterSenderAddress.CheckState = 0
-            Me.chkFilterTo.CheckState = 0
+            Me.chkFilterSubject.CheckState = CheckState.Unchecked
+            Me.chkFilterSender.CheckState = CheckState.Unchecked
+            Me.chkFilterSenderAddress.CheckState = CheckState.Unchecked
+            Me.chkFilterTo.CheckState = CheckState.Unchecked
         Else
             ' When the user leaves "all emails", only the filters that already have text are
             ' checked again.
             If Me.txtSubject.Text <> "" Then
-                Me.chkFilterSubject.CheckState = 1
+                Me.chkFilterSubject.CheckState = CheckState.Checked
             End If
             If Me.txtSender.Text <> "" Then
-                Me.chkFilterSender.CheckState = 1
+                Me.chkFilterSender.CheckState = CheckState.Checked
             End If
             If Me.txtFilterSenderAddress.Text <> "" Then
-                Me.chkFilterSenderAddress.CheckState = 1
+                Me.chkFilterSenderAddress.CheckState = CheckState.Checked
             End If
             If Me.txtFilterTo.Text <> "" Then
-                Me.chkFilterTo.CheckState = 1
+                Me.chkFilterTo.CheckState = CheckState.Checked
             End If
         End If
 
@@ -280,7 +279,7 @@ Err:	'if user exits without selecting a folder
         ' Clearing the text does not turn either off.
         If Me.txtFilterSenderAddress.Text <> "" Then
             Me.optFilterOnlyThose.Checked = True
-            Me.chkFilterSenderAddress.CheckState = 1
+            Me.chkFilterSenderAddress.CheckState = CheckState.Checked
         End If
 
         SetDirty()
@@ -289,7 +288,7 @@ Err:	'if user exits without selecting a folder
     Private Sub txtFilterTo_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles txtFilterTo.TextChanged
         If Me.txtFilterTo.Text <> "" Then
             Me.optFilterOnlyThose.Checked = True
-            Me.chkFilterTo.CheckState = 1
+            Me.chkFilterTo.CheckState = CheckState.Checked
         End If
 
         SetDirty()
@@ -321,7 +320,7 @@ Err:	'if user exits without selecting a folder
         ' A non-empty pattern checks the attachment option. Clearing the pattern leaves the option
         ' checked.
         If Me.txtPrintAttachmentsFilter.Text <> "" Then
-            Me.chkPrintAttachmentsWanted.CheckState = 1
+            Me.chkPrintAttachmentsWanted.CheckState = CheckState.Checked
         End If
         SetDirty()
     End Sub
@@ -333,7 +332,7 @@ Err:	'if user exits without selecting a folder
     Private Sub txtSender_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles txtSender.TextChanged
         If txtSender.Text <> "" Then
             Me.optFilterOnlyThose.Checked = True
-            Me.chkFilterSender.CheckState = 1
+            Me.chkFilterSender.CheckState = CheckState.Checked
         End If
 
         SetDirty()
@@ -342,7 +341,7 @@ Err:	'if user exits without selecting a folder
     Private Sub txtSubject_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles txtSubject.TextChanged
         If txtSubject.Text <> "" Then
             Me.optFilterOnlyThose.Checked = True
-            Me.chkFilterSubject.CheckState = 1
+            Me.chkFilterSubject.CheckState = CheckState.Checked
         End If
 
         SetDirty()

@@ -183,7 +183,7 @@ ErrorHandler:
         ' XmlSerializer messages for malformed files start with this text. The extra hint is shown
         ' only for those.
         If errMsg.StartsWith("There is an error in XML document") Then
-            YSUtil_MsgBox("Try deleting the file at " & YSUtil_GetAppDataFolder(False) & "\PageSettings.xml", 0, "")
+            YSUtil_MsgBox("Try deleting the file at " & YSUtil_GetAppDataFolder(False) & "\PageSettings.xml", MsgBoxStyle.OkOnly, "")
         End If
     End Sub
 #End Region
