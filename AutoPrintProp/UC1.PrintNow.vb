@@ -166,7 +166,7 @@ Partial Public Class UC1
 errHandler:
         cmdCancel.Enabled = False
         cmdPrintNow.Enabled = True
-        YSUtil_MsgBox("Error occurred at line " & l_line & ".  Reason: " & Err.Description, MsgBoxResult.Ok, "AutoPrint.PrintNow")
+        YSUtil_MsgBox("Error occurred at line " & l_line & ".  Reason: " & Err.Description, MsgBoxStyle.OkOnly, "AutoPrint.PrintNow")
         Err.Clear()
         Return False
     End Function

@@ -113,7 +113,7 @@ Public Class frmPrinterPageSetups
         ' Keeps the success path out of the error handler.
         Exit Sub
 ErrorHandler:
-        YSUtil_MsgBox("Error occurred at line " & lineNumber & ".  Reason: " & Err.Description, MsgBoxResult.Ok, "AutoPrint.cmdPageSetup")
+        YSUtil_MsgBox("Error occurred at line " & lineNumber & ".  Reason: " & Err.Description, MsgBoxStyle.OkOnly, "AutoPrint.cmdPageSetup")
     End Sub
 
     Private Sub cmdPrinterSetup_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdPrinterSetup.Click
@@ -179,7 +179,7 @@ ErrorHandler:
         Exit Sub
 ErrorHandler:
         Dim errMsg As String = Err.Description
-        YSUtil_MsgBox("Error occurred.  Reason: " & errMsg, MsgBoxResult.Ok, "AutoPrint.cmdPrinterSetup")
+        YSUtil_MsgBox("Error occurred.  Reason: " & errMsg, MsgBoxStyle.OkOnly, "AutoPrint.cmdPrinterSetup")
         ' XmlSerializer messages for malformed files start with this text. The extra hint is shown
         ' only for those.
         If errMsg.StartsWith("There is an error in XML document") Then
@@ -266,7 +266,7 @@ ErrorHandler:
 
         Exit Sub
 ErrorHandler:
-        YSUtil_MsgBox("Error occurred at line " & lineNumber & ".  Reason: " & Err.Description, MsgBoxResult.Ok, "AutoPrint.cmdEmailPageSetup")
+        YSUtil_MsgBox("Error occurred at line " & lineNumber & ".  Reason: " & Err.Description, MsgBoxStyle.OkOnly, "AutoPrint.cmdEmailPageSetup")
     End Sub
 
     Private Sub cmdEmailPrinterSetup_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdEmailPrinterSetup.Click
@@ -355,7 +355,7 @@ ErrorHandler:
         Exit Sub
 ErrorHandler:
         Dim myErrMsg As String = Err.Description
-        YSUtil_MsgBox("Error occurred at line " & lineNumber & ".  Reason: " & myErrMsg, MsgBoxResult.Ok, "AutoPrint.cmdEmailPrinterSetup")
+        YSUtil_MsgBox("Error occurred at line " & lineNumber & ".  Reason: " & myErrMsg, MsgBoxStyle.OkOnly, "AutoPrint.cmdEmailPrinterSetup")
         ' Clears the error once it has been reported.
         Err.Clear()
 
@@ -390,7 +390,7 @@ ErrorHandler:
         Return oSettings
 
 ErrorHandler:
-        YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, MsgBoxResult.Ok, "AutoPrint.ReadMyPageSettings")
+        YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, MsgBoxStyle.OkOnly, "AutoPrint.ReadMyPageSettings")
         Err.Clear()
 
         If oSR IsNot Nothing Then
@@ -431,7 +431,7 @@ ErrorHandler:
         Return True
 
 ErrorHandler:
-        YSUtil_MsgBox("Error occurred at line " & lineNumber & ".  Reason: " & Err.Description, MsgBoxResult.Ok, "AutoPrint.StripUnicodeCharacters")
+        YSUtil_MsgBox("Error occurred at line " & lineNumber & ".  Reason: " & Err.Description, MsgBoxStyle.OkOnly, "AutoPrint.StripUnicodeCharacters")
     End Function
 
     ''' <summary>
@@ -447,7 +447,7 @@ ErrorHandler:
 
         Return s.Replace("&", "x")
 ErrorHandler:
-        YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, MsgBoxResult.Ok, "AutoPrint.RemoveUnicode")
+        YSUtil_MsgBox("Error occurred.  Reason: " & Err.Description, MsgBoxStyle.OkOnly, "AutoPrint.RemoveUnicode")
     End Function
 
     Private Sub cmdExit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdExit.Click
