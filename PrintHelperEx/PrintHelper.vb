@@ -52,7 +52,6 @@ Module PrintHelper
             If iWnd Then
                 ShowWindow(iWnd, SW_HIDE)
             Else
-                strClass = Nothing
                 strTitle = "Adobe Acrobat Professional"
                 iWnd = FindWindow(strClass, strTitle)
                 If iWnd Then
